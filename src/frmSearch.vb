@@ -1,0 +1,113 @@
+Public Class frmSearch
+
+    Public cityArray() As String
+    ''' <summary>
+    ''' Only OK sets this, so the caller can tell OK from Cancel after Close.
+    ''' </summary>
+    Public clickedOK As Boolean = False
+
+#Region "Menu"
+    Private Sub MenuItem2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuCancel.Click
+        Me.Close()
+    End Sub
+#End Region
+
+#Region "ButtonSearch_Click"
+    Private Sub ButtonSearch_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonSearch.Click
+
+        If Len(Trim(SearchBox.Text)) = 0 Then Exit Sub
+        ' Any run-time error still reaches BackToNormal, which re-enables the controls.
+        On Error GoTo BackToNormal
+
+        ButtonSearch.Enabled = False
+        SearchBox.Enabled = False
+
+        Dim BMap, CharIndex As Long, CityText, Cityname As String
+        Cityname = ""
+
+        ' iff cityArray was set before, clear it
+        cityArray = Nothing
+
+        Status.Text = "Searching..."
+        ' Lets "Searching..." repaint before the blocking download.
+        DoEvents()
+        CityList.Items.Clear()
+
+        CityText = DownloadData("http://desktopfw.weather.com/search/search?where=" & Replace(SearchBox.Text, " ", "%20") & "&dwiam=&prod=desktop3")
+
+        ' A reply without "<search ver" is treated as an error message, not results.
+        If InStr(CityText, "<search ver") = 0 Then
+            Select Case CityText
+                Case "Cannot find Internet connection!"
+                    Status.Text = "Cannot find Internet connection!"
+                Case Else
+                    Status.Text = "Could not retrieve search results!"
+            End Select
+            GoTo BackToNormal
+        End If
+
+        If InStr(1, CityText, "<loc id", vbTextCompare) = 0 Then
+            Status.Text = "0 cities found."
+            GoTo BackToNormal
+        End If
+
+        Dim K As Long
+        For K = 1 To Len(CityText)
+            BMap = InStr(K + 1, CityText, "<loc id=", vbTextCompare)
+            If BMap = 0 Then Exit For
+            CharIndex = InStr(BMap + 1, CityText, " t", vbTextCompare)
+            ' Ids are joined with "|||" and split below, so cityArray index N matches CityList
+            ' item N.
+            If Len(Cityname) <> 0 Then Cityname = Cityname & "|||"
+            ' The id starts after the 8-character "<loc id=" and its opening quote, and the length
+            ' drops the closing quote. For `<loc id="ABC" t` at BMap 1, " t" is at 14, so Mid(10,
+            ' 3) gives "ABC".
+            Cityname = Cityname & Mid(CityText, BMap + 9, (CharIndex - BMap - 10))
+
+            BMap = InStr(CharIndex + 1, CityText, ">", vbTextCompare)
+            CharIndex = InStr(BMap + 1, CityText, "<", vbTextCompare)
+            ' The shown name is the text between the tag's ">" and the next "<".
+            CityList.Items.Add(Replace(Replace(Mid(CityText, BMap + 1, (CharIndex - BMap - 1)), ", United States", ""), vbLf, ""))
+            ' Moves the scan past this match; Next adds one more and the search begins at K + 1.
+            K = BMap + 1
+        Next K
+        cityArray = Split(Cityname, "|||")
+
+        Select Case CityList.Items.Count()
+            Case 1
+                Status.Text = CityList.Items.Count() & " city found."
+                MenuOK.Enabled = True
+            Case Is > 1
+                Status.Text = CityList.Items.Count() & " cities found."
+                MenuOK.Enabled = True
+            Case 0
+                Status.Text = "No cities found."
+        End Select
+
+BackToNormal:
+        If CityList.Items.Count <> 0 Then
+            CityList.SelectedIndex = 0
+        End If
+        ButtonSearch.Enabled = True
+        SearchBox.Enabled = True
+
+    End Sub
+#End Region
+
+#Region "SearchBox_KeyDown"
+    Private Sub SearchBox_KeyDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles SearchBox.KeyDown
+
+        If e.KeyCode = Keys.Enter Then
+            ButtonSearch_Click(sender, e)
+        End If
+
+    End Sub
+#End Region
+
+    Private Sub MenuOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuOK.Click
+        clickedOK = True
+        Me.Close()
+    End Sub
+
+
+End Class
