@@ -92,10 +92,10 @@ Partial Module modMisc
     Public Sub Timeout(ByVal Duration)
         Dim Start As Long
 
-        Start = Timer ' Set start time.
+        Start = DateAndTime.Timer ' Set start time.
         ' Busy-waits for Duration seconds of the system Timer while pumping messages, so other
         ' events can run during the wait.
-        Do While Timer - Start < Duration
+        Do While DateAndTime.Timer - Start < Duration
             DoEvents() 'Yield to other processes.
         Loop
     End Sub
