@@ -111,6 +111,7 @@ Partial Class frmMain
         Me.Tabs.Controls.Add(Me.TabDetailed)
         Me.Tabs.Controls.Add(Me.TabMaps)
         Me.Tabs.Controls.Add(Me.TabAlerts)
+        Me.Tabs.Dock = System.Windows.Forms.DockStyle.Top
         Me.Tabs.Location = New System.Drawing.Point(0, 0)
         Me.Tabs.Name = "Tabs"
         Me.Tabs.SelectedIndex = 0

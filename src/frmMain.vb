@@ -108,9 +108,9 @@ Public Class frmMain
 
         MenuRefresh.Enabled = False : MenuMenu.Enabled = False : Tabs.Enabled = False
 
-        ' A panel wider than the working area is shrunk to 85% of it, then centred.
-        If Not StatusPanel.Width <= Screen.PrimaryScreen.WorkingArea.Width Then StatusPanel.Width = Screen.PrimaryScreen.WorkingArea.Width * 0.85
-        StatusPanel.Top = Screen.PrimaryScreen.WorkingArea.Height / 2 - (StatusPanel.Height / 2) : StatusPanel.Left = Screen.PrimaryScreen.WorkingArea.Width / 2 - (StatusPanel.Width / 2)
+        ' A panel wider than the client area is shrunk to 85% of it, then centred.
+        If Not StatusPanel.Width <= ClientSize.Width Then StatusPanel.Width = ClientSize.Width * 0.85
+        StatusPanel.Top = ClientSize.Height / 2 - (StatusPanel.Height / 2) : StatusPanel.Left = ClientSize.Width / 2 - (StatusPanel.Width / 2)
         UpdateBar.Value = 0 : StatusPanel.Visible = True
         UpdateStatus("Downloading weather data...")
 
@@ -118,8 +118,8 @@ Public Class frmMain
         If Len(cityCode) <> 0 Then
             data1 = DownloadData("http://desktopfw.weather.com/weather/local/" + cityCode + "?&hbhf=" + displayHours + "&cc=%2A&dayf=" + displayDays + "&ut=F&ud=M&ur=I&us=M&up=I&fwiam=100&dayd=0")
             ' The feed must contain a DNAM tag, matched in any case. Otherwise the text becomes a
-            ' status message that fails the length check below.
-            If InStr(UCase(data1), "<DNAM>") = 0 Then
+            ' status message that fails the length check below; a lost connection keeps its own.
+            If InStr(UCase(data1), "<DNAM>") = 0 And data1 <> "Cannot find Internet connection!" Then
                 data1 = "Weather data is currently not available!"
             End If
         Else

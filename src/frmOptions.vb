@@ -258,9 +258,9 @@ Public Class frmOptions
     ''' </summary>
     Private Sub LoadData()
         Dim lvI As System.Windows.Forms.ListViewItem
-        Dim intToday As Decimal = CInt(GetSetting("Data", "Today"))
-        Dim intThisMonth As Decimal = CInt(GetSetting("Data", "ThisMonth"))
-        Dim intLastMonth As Decimal = CInt(GetSetting("Data", "LastMonth"))
+        Dim intToday As Decimal = Val(GetSetting("Data", "Today"))
+        Dim intThisMonth As Decimal = Val(GetSetting("Data", "ThisMonth"))
+        Dim intLastMonth As Decimal = Val(GetSetting("Data", "LastMonth"))
         Dim strToday As String = "KB"
         Dim strThisMonth As String = "KB"
         Dim strLastMonth As String = "KB"

@@ -358,7 +358,7 @@ Partial Module modMisc
     End Function
     
     Public Function AppPath() As String
-        Return System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetCallingAssembly.GetName.CodeBase)
+        Return System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetCallingAssembly.Location)
     End Function
     
     Public Function GetForecastsSkin() As String

@@ -27,8 +27,8 @@ Partial Module modMisc
         myWebrequest.Timeout = 60000
 
         ' Holds the KB total downloaded so far today.
-        secondsSinceLastCheck = CInt(GetSetting("Data", "Today"))
-        lastMonth = CInt(GetSetting("Data", "ThisMonth"))
+        secondsSinceLastCheck = Val(GetSetting("Data", "Today"))
+        lastMonth = Val(GetSetting("Data", "ThisMonth"))
         Try
             lastCheckDate = CDate(GetSetting("Data", "TodayDate"))
         Catch ex As Exception

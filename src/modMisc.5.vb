@@ -160,7 +160,7 @@ Partial Module modMisc
                             s3 = Replace(s3, "[DAILY SUNSET AMPM]", ConvertTime(GetTagAny("Daily", "Set" & CInt(lngX + daystart - 1)), False))
                         End If
                         If InStr(1, s3, "[DAILY WIND FULL DAY]", CompareMethod.Binary) Then
-                            s3 = Replace(s3, "[DAILY WIND FULL DAY]", GetTagWind("Daily", Val(CInt(lngX + daystart - 1)), True, True, True))
+                            s3 = Replace(s3, "[DAILY WIND FULL DAY]", GetTagWind("Daily", "1" & Val(CInt(lngX + daystart - 1)), True, True, True))
                         End If
                         If InStr(1, s3, "[DAILY WIND DAY]", CompareMethod.Binary) Then
                             ' Day wind values are keyed with a "1" prefix and night values with

@@ -367,12 +367,6 @@ Partial Module modMisc
         'Convert precipitation to metric
         If unitPrecip <> "inches" Then
 
-            If InStr(1, DetailedText, "AN INCH", CompareMethod.Text) <> 0 Then
-
-                DetailedText = ConvertDetailedPre(DetailedText, "AN INCH", unitPrecip)
-
-            End If
-
             If InStr(1, DetailedText, "ONE INCH", CompareMethod.Text) <> 0 Then
 
                 DetailedText = ConvertDetailedPre(DetailedText, "ONE INCH", unitPrecip)
@@ -385,9 +379,15 @@ Partial Module modMisc
 
             End If
 
-            If InStr(1, DetailedText, "A HALF OF AN INCH", CompareMethod.Text) <> 0 Then
+            If InStr(1, DetailedText, "A HALF AN INCH", CompareMethod.Text) <> 0 Then
 
-                DetailedText = ConvertDetailedPre(DetailedText, "A HALF OF AN INCH", unitPrecip)
+                DetailedText = ConvertDetailedPre(DetailedText, "A HALF AN INCH", unitPrecip)
+
+            End If
+
+            If InStr(1, DetailedText, "AN INCH", CompareMethod.Text) <> 0 Then
+
+                DetailedText = ConvertDetailedPre(DetailedText, "AN INCH", unitPrecip)
 
             End If
 
@@ -618,7 +618,7 @@ Partial Module modMisc
             If InStr("|INCHES OF|INCHES|", "|" & areaToConvert & "|") = 0 Then
                 detailedText = Mid(detailedText, 1, startPoint - 1) & stringToConvert & " " & unitPre & Mid(detailedText, startPoint + Len(areaToConvert))
 
-                startPoint = InStr(endPoint, detailedText, areaToConvert, CompareMethod.Text)
+                startPoint = InStr(startPoint + 1, detailedText, areaToConvert, CompareMethod.Text)
             End If
 
         Loop

@@ -412,7 +412,7 @@ ErrHandler:     ' Error-handling routine.
         For Each xdNode In anXML.SelectNodes("/weather/loc")
             For Each xdNode2 In xdNode.ChildNodes
                 Select Case xdNode2.Name
-                    Case "dname"
+                    Case "dnam"
                         SaveSetting("Current", "City", RemoveJunk(xdNode2.InnerText))
                     Case "lat"
                         SaveSetting("Current", "Latitude", RemoveJunk(xdNode2.InnerText))
