@@ -263,15 +263,18 @@ Partial Module modMisc
         If Len(alerts) > 0 Then
 
             SaveSetting("Current", "AlertBlurb", alerts)
-            ' The count and the AlertN.txt files cover every ID received, including alerts ignored
-            ' or filtered out above. File N holds the Nth ID in severeID.
+            ' The count covers every ID received, including alerts ignored or filtered out above.
+            ' File N holds the Nth shown alert, the one the Nth blurb links to.
             SaveSetting("Current", "AlertCount", CStr(UBound(ProcessAlerts) + 1))
+            N = 0
             For I = 0 To UBound(ProcessAlerts)
+                If Blurb(I) Is Nothing Then Continue For
+                N = N + 1
                 ' The complete "<BR/><BR/>" markers are first swapped to a placeholder, so
                 ' removing the stray "<BR/><BR/" fragments cannot eat them, and then restored. The
                 ' last step adds a space after every "...". The placeholder text must never occur
                 ' in alert text.
-                SaveFile(AppPath() & "\Skins\Forecasts\" & skin & "\" & dummyCity & "\" & "Alert" & CStr(I + 1) & ".txt", VB.Replace(VB.Replace(VB.Replace(VB.Replace(filterData(I), "<BR/><BR/>", "*#&@^!%@"), "<BR/><BR/", ""), "*#&@^!%@", "<BR/><BR/>"), "...", "... "))
+                SaveFile(AppPath() & "\Skins\Forecasts\" & skin & "\" & dummyCity & "\" & "Alert" & CStr(N) & ".txt", VB.Replace(VB.Replace(VB.Replace(VB.Replace(filterData(I), "<BR/><BR/>", "*#&@^!%@"), "<BR/><BR/", ""), "*#&@^!%@", "<BR/><BR/>"), "...", "... "))
             Next I
             SaveSetting("Current", "AlertsAvailable", "True")
 

@@ -1,0 +1,196 @@
+Imports System.Net
+
+Public Class UpdateTests
+
+    Private Shared Function UpdateCity(ByVal city As String, ByVal code As String) As frmMain
+        SetCities(city & "  [" & code & "]")
+        SetActiveCity(city & "  ", code)
+        Dim main = NewMainWindow()
+        main.MenuRefresh.PerformClick()
+        Return main
+    End Function
+
+    <Fact>
+    Sub Update_WritesTheSixPagesOfTheActiveCity()
+        OnUi(Sub()
+                 Reset()
+                 Dim main = UpdateCity("Springfield, IL", "USIL1117")
+
+                 Assert.False(main.StatusPanel.Visible)
+                 Assert.Equal(main.UpdateBar.Maximum, main.UpdateBar.Value)
+                 Dim current = Page("USIL1117", "Current.html")
+                 Assert.Contains("<b>Springfield, IL</b>", current)
+                 Assert.Contains("Temperature: 68&deg;F", current)
+                 Assert.Contains("Wind: W 12 mph gusting to 20 mph", current)
+                 Assert.Contains("Barometer: 30.12 inches and rising", current)
+                 Assert.Contains("Updated 12/15/2026 @ 3:50 PM", current)
+                 Dim hourly = Page("USIL1117", "Hourly.html")
+                 Assert.Equal(12, Count(hourly, "<tr>"))
+                 Assert.Contains("<td>Tue 4 PM</td>", hourly)
+                 Assert.Contains("<td>Wed 12 AM</td>", hourly)
+                 Dim daily = Page("USIL1117", "Daily.html")
+                 Assert.Equal(7, Count(daily, "<tr>"))
+                 Assert.Contains("<td>70&deg;F</td><td>W 8 mph</td>", daily)
+                 Dim detailed = Page("USIL1117", "Detailed.html")
+                 Assert.Equal(14, Count(detailed, "<p>"))
+                 Assert.Contains("<b>Tuesday Night</b> Dec 15<br>Clear. Low 45F. Winds W at 5 to 10 mph.", detailed)
+                 Assert.Contains("&lat=39.80&long=-89.64&w=210", Page("USIL1117", "Map.html"))
+                 Dim alert = Page("USIL1117", "Alert.html")
+                 Assert.Contains("<A HREF=""Alert1.html"">Flood warning for the sangamon river near riverton...</A>", alert)
+                 Assert.Contains("<A HREF=""Alert2.html"">Winter storm watch in effect from thursday evening through friday afternoon...</A>", alert)
+                 Assert.Contains("Minor flooding", Page("USIL1117", "Alert1.html"))
+             End Sub)
+    End Sub
+
+    <Fact>
+    Sub Update_ShowsMetricUnitsInThePages_TheNarrativeIncluded()
+        OnUi(Sub()
+                 Reset()
+                 SaveSetting("Conversion", "Temp", "C")
+                 SaveSetting("Conversion", "Wind", "km/h")
+                 SaveSetting("Conversion", "Vis", "km")
+                 SaveSetting("Conversion", "Bar", "hPa")
+                 SaveSetting("Conversion", "Pre", "cm")
+                 SaveSetting("Conversion", "WindInDegrees", "True")
+                 UpdateCity("Springfield, IL", "USIL1117")
+
+                 Dim current = Page("USIL1117", "Current.html")
+                 Assert.Contains("Temperature: 20&deg;C", current)
+                 Assert.Contains("Wind: 270&deg; 19 km/h gusting to 32 km/h", current)
+                 Assert.Contains("Visibility: 16.1 km", current)
+                 Assert.Contains("Barometer: 1020 hPa and rising", current)
+                 Assert.Contains("<td>21&deg;C</td><td>270&deg; 13 km/h</td>", Page("USIL1117", "Daily.html"))
+                 Dim detailed = Page("USIL1117", "Detailed.html")
+                 Assert.Contains("Partly cloudy.&nbsp; Highs near 20&deg;C and winds W at 16 km/h to 24 km/h.", detailed)
+                 Assert.Contains("Low 7&deg;C.&nbsp; Winds W at 8 km/h to 16 km/h.", detailed)
+                 Assert.Contains("Rainfall around 2.5 cm.", detailed)
+                 Assert.Contains("Rainfall around 0.6 cm.", detailed)
+                 Assert.Contains("Rainfall near 1.3 cm.", detailed)
+                 Assert.Contains("Rainfall less than 2.5 cm.", detailed)
+                 Assert.Contains("Expect 5.1 to 10.2 cm of snow.", detailed)
+             End Sub)
+    End Sub
+
+    <Fact>
+    Sub UnitRules_ConvertEachUnitOfTheOptions()
+        OnUi(Sub()
+                 Reset()
+                 Assert.Equal("8.9", ConvertWind("20", "m/s"))
+                 Assert.Equal("17.4", ConvertWind("20", "kts"))
+                 Assert.Equal("5", ConvertWind("20", "bft"))
+                 Assert.Equal("12", ConvertWind("75", "bft"))
+                 Assert.Equal("762", ConvertBarometer("30", "mm"))
+                 Assert.Equal("101.6", ConvertBarometer("30", "kPa"))
+                 Assert.Equal("1015.9", ConvertBarometer("30", "mb"))
+                 Assert.Equal("30.5", ConvertPrecipitation("1.2", "mm"))
+                 Assert.Equal("-9", ConvertTemp("15"))
+                 SaveSetting("Conversion", "UseTenths", "True")
+                 Assert.Equal("21.1", ConvertTemp("70"))
+                 Assert.Equal("-0.6", ConvertTemp("31"))
+             End Sub)
+    End Sub
+
+    <Fact>
+    Sub Alerts_IgnoreMode_HidesAlertsWithAFilterWord_AndLinksTheShownText()
+        OnUi(Sub()
+                 Reset()
+                 SaveSetting("SevereAlert", "Filter", "flood")
+                 UpdateCity("Springfield, IL", "USIL1117")
+
+                 Dim alert = Page("USIL1117", "Alert.html")
+                 Assert.Equal(1, Count(alert, "<A HREF"))
+                 Assert.Contains("<A HREF=""Alert1.html"">Winter storm watch", alert)
+                 Assert.Contains("Heavy snow is possible", Page("USIL1117", "Alert1.html"))
+             End Sub)
+    End Sub
+
+    <Fact>
+    Sub Alerts_ShowMode_KeepsOnlyAlertsWithEveryFilterWord()
+        OnUi(Sub()
+                 Reset()
+                 SaveSetting("SevereAlert", "Filter", "flood|||||riverton")
+                 SaveSetting("SevereAlert", "ShowFilteredWords", "True")
+                 UpdateCity("Springfield, IL", "USIL1117")
+
+                 Dim alert = Page("USIL1117", "Alert.html")
+                 Assert.Equal(1, Count(alert, "<A HREF"))
+                 Assert.Contains("<A HREF=""Alert1.html"">Flood warning", alert)
+             End Sub)
+    End Sub
+
+    <Fact>
+    Sub Alerts_TheBuiltInIgnoreListLeavesNoAlert()
+        OnUi(Sub()
+                 Reset()
+                 UpdateCity("Springfield, MO", "USMO0828")
+
+                 Assert.Contains("No severe alerts have been issued for Springfield, MO.", Page("USMO0828", "Alert.html"))
+                 Assert.Equal("", GetSetting("Current", "AlertBlurb"))
+             End Sub)
+    End Sub
+
+    <Fact>
+    Sub SkinCounts_ChangeTheRequestAndTheRows()
+        OnUi(Sub()
+                 Reset()
+                 SaveSetting("Skins", "DisplayHours", "5")
+                 SaveSetting("Skins", "DisplayDays", "3")
+                 UpdateCity("Oslo, Norway", "NOXX0029")
+
+                 Assert.Equal("5", GetSetting("Hourly", "Count"))
+                 Assert.Equal("3", GetSetting("Daily", "Count"))
+                 Assert.Equal(5, Count(Page("NOXX0029", "Hourly.html"), "<tr>"))
+                 Assert.Equal(3, Count(Page("NOXX0029", "Daily.html"), "<tr>"))
+                 Assert.Equal(6, Count(Page("NOXX0029", "Detailed.html"), "<p>"))
+             End Sub)
+    End Sub
+
+    <Fact>
+    Sub DataCounters_GrowWithEachDownload_AndRollOverWithTheMonth()
+        OnUi(Sub()
+                 Reset()
+                 SaveSetting("Data", "Today", "40")
+                 SaveSetting("Data", "ThisMonth", "500")
+                 SaveSetting("Data", "TodayDate", CStr(Date.Today.AddMonths(-1)))
+                 Dim main = UpdateCity("Oslo, Norway", "NOXX0029")
+
+                 Dim today = CInt(GetSetting("Data", "Today"))
+                 Assert.InRange(today, 1, 39)
+                 Assert.Equal("500", GetSetting("Data", "LastMonth"))
+                 Assert.Equal(CStr(today), GetSetting("Data", "ThisMonth"))
+                 Assert.Equal(CStr(Date.Today), GetSetting("Data", "TodayDate"))
+
+                 main.MenuRefresh.PerformClick()
+                 Assert.Equal(2 * today, CInt(GetSetting("Data", "Today")))
+                 Assert.Equal(CStr(2 * today), GetSetting("Data", "ThisMonth"))
+             End Sub)
+    End Sub
+
+    <Fact>
+    Sub Errors_ShowTheirMessageInsideTheWindow()
+        OnUi(Sub()
+                 Reset()
+                 Dim main = NewMainWindow()
+                 main.MenuRefresh.PerformClick()
+                 Assert.Equal("Active city has not been selected!", main.StatusMessage.Text)
+                 Assert.True(main.ClientRectangle.Contains(main.StatusPanel.Bounds))
+                 Assert.True(main.MenuRefresh.Enabled)
+
+                 SetActiveCity("Nowhere", "XXXX0000")
+                 main.MenuRefresh.PerformClick()
+                 Assert.Equal("Weather data is currently not available!", main.StatusMessage.Text)
+
+                 SetActiveCity("Oslo, Norway  ", "NOXX0029")
+                 Dim proxy = WebRequest.DefaultWebProxy
+                 WebRequest.DefaultWebProxy = New WebProxy("http://127.0.0.1:9")
+                 Try
+                     main.MenuRefresh.PerformClick()
+                 Finally
+                     WebRequest.DefaultWebProxy = proxy
+                 End Try
+                 Assert.Equal("Cannot find Internet connection!", main.StatusMessage.Text)
+                 Assert.False(File.Exists(Path.Combine(AppPath(), "Skins", "Forecasts", "Splendid", "NOXX0029", "Current.html")))
+             End Sub)
+    End Sub
+
+End Class
