@@ -110,6 +110,14 @@ Friend Module Harness
     End Function
 
     ''' <summary>
+    ''' Clicks a control as the mouse does; Mono raises a check box's CheckStateChanged for a
+    ''' click, not for Checked set by code.
+    ''' </summary>
+    Sub ClickOn(ByVal target As Control)
+        GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(target, {EventArgs.Empty})
+    End Sub
+
+    ''' <summary>
     ''' Types into a message or input box and presses one of its buttons.
     ''' </summary>
     Function AnswerBox(ByVal button As String, Optional ByVal typed As String = Nothing) As StrongBox(Of Boolean)
