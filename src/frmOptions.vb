@@ -644,6 +644,8 @@ Public Class frmOptions
         If frmSearch.clickedOK AndAlso frmSearch.CityList.SelectedIndex > -1 Then
             AddItemToCombo(ComboCity, frmSearch.CityList.Items(frmSearch.CityList.SelectedIndex) & "  [" & frmSearch.cityArray(frmSearch.CityList.SelectedIndex) & "]")
             ComboCity.Text = frmSearch.CityList.Items(frmSearch.CityList.SelectedIndex) & "  [" & frmSearch.cityArray(frmSearch.CityList.SelectedIndex) & "]"
+            ButtonEditCity.Enabled = True
+            ButtonRemoveCity.Enabled = True
             changedCitiesList = True
             changedCitiesActive = True
             changedCities = True

@@ -36,19 +36,18 @@ Public Class OptionsTests
     Sub CitiesTab_AddsEditsAndRemovesCities_ThenTheMainWindowFollows()
         OnUi(Sub()
                  Reset()
-                 SetCities("Springfield, IL  [USIL1117]")
-                 SetActiveCity("Springfield, IL  ", "USIL1117")
-                 Directory.CreateDirectory(Path.Combine(AppPath(), "Skins", "Forecasts", "Splendid", "USIL1117"))
+                 SetCities()
+                 Directory.CreateDirectory(Path.Combine(AppPath(), "Skins", "Forecasts", "Splendid", "USMO0828"))
                  Dim main = NewMainWindow()
                  Dim cancelled, searched, added, edited, removed As Runtime.CompilerServices.StrongBox(Of Boolean)
 
                  Dim seen = WhenOpen(Function(f) TypeOf f Is frmOptions,
                      Sub(f)
                          Dim options = CType(f, frmOptions)
-                         Assert.True(options.Tabs.SelectedIndex = 1, "tab " & options.Tabs.SelectedIndex)
+                         Assert.Equal(1, options.Tabs.SelectedIndex)
                          cancelled = WhenOpen(Function(s) TypeOf s Is frmSearch, Sub(s) CType(s, frmSearch).MenuCancel.PerformClick())
                          options.ButtonAddCity.PerformClick()
-                         Assert.True(options.ComboCity.Items.Count = 1, "count")
+                         Assert.Equal(0, options.ComboCity.Items.Count)
                          searched = WhenOpen(Function(s) TypeOf s Is frmSearch,
                              Sub(s)
                                  Dim search = CType(s, frmSearch)
@@ -59,6 +58,7 @@ Public Class OptionsTests
                              End Sub)
                          options.ButtonAddCity.PerformClick()
                          Assert.Equal("Springfield, MO  [USMO0828]", options.ComboCity.Text)
+                         Assert.True(options.ButtonEditCity.Enabled AndAlso options.ButtonRemoveCity.Enabled)
                          added = AnswerBox("OK", "NOXX0029")
                          options.ButtonAddCode.PerformClick()
                          Assert.Equal("NOXX0029  [NOXX0029]", options.ComboCity.Text)
@@ -67,22 +67,22 @@ Public Class OptionsTests
                          options.ComboCity.SelectedIndex = 0
                          removed = AnswerBox("Yes")
                          options.ButtonRemoveCity.PerformClick()
-                         options.ComboCity.SelectedIndex = 1
+                         options.ComboCity.SelectedIndex = 0
                          ClickOn(options.CheckBoxAutoUpdate)
                          options.Close()
                      End Sub)
                  main.MenuItem8.PerformClick()
 
                  Assert.True(seen.Value AndAlso cancelled.Value AndAlso searched.Value AndAlso added.Value AndAlso edited.Value AndAlso removed.Value)
-                 Assert.Equal({"Springfield, MO  [USMO0828]", "Oslo  [NOXX0029]"}, File.ReadAllLines(Path.Combine(AppPath(), "CityCode.cmb")))
-                 Assert.False(Directory.Exists(Path.Combine(AppPath(), "Skins", "Forecasts", "Splendid", "USIL1117")))
+                 Assert.Equal({"Oslo  [NOXX0029]"}, File.ReadAllLines(Path.Combine(AppPath(), "CityCode.cmb")))
+                 Assert.False(Directory.Exists(Path.Combine(AppPath(), "Skins", "Forecasts", "Splendid", "USMO0828")))
                  Assert.Equal("Oslo  ", GetSetting("ActiveCity", "City"))
                  Assert.Equal("NOXX0029", GetSetting("ActiveCity", "Code"))
                  Assert.Equal("True", GetSetting("ActiveCity", "AutoUpdate"))
                  Dim items = main.MenuChangeActiveCity.MenuItems
-                 Assert.Equal(4, items.Count)
-                 Assert.Equal("Oslo  [NOXX0029]", items(3).Text)
-                 Assert.True(items(3).Checked)
+                 Assert.Equal(3, items.Count)
+                 Assert.Equal("Oslo  [NOXX0029]", items(2).Text)
+                 Assert.True(items(2).Checked)
                  Assert.Contains("<b>Oslo</b>", Page("NOXX0029", "Current.html"))
              End Sub)
     End Sub
