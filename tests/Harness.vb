@@ -89,6 +89,19 @@ Friend Module Harness
     End Function
 
     ''' <summary>
+    ''' Runs an action with the feed out of reach: its proxy points at a closed port.
+    ''' </summary>
+    Sub WithoutFeed(ByVal action As Action)
+        Dim proxy = Net.WebRequest.DefaultWebProxy
+        Net.WebRequest.DefaultWebProxy = New Net.WebProxy("http://127.0.0.1:9")
+        Try
+            action()
+        Finally
+            Net.WebRequest.DefaultWebProxy = proxy
+        End Try
+    End Sub
+
+    ''' <summary>
     ''' Answers the next modal window that matches: a timer finds it while its loop runs, and the
     ''' answer acts on it. The returned flag tells whether it was found.
     ''' </summary>

@@ -182,6 +182,8 @@ Public Class OptionsTests
                  NewMainWindow().MenuRefresh.PerformClick()
                  Assert.Equal(24, Count(Page("NOXX0029", "Hourly.html"), "<tr>"))
                  Assert.Equal(10, Count(Page("NOXX0029", "Daily.html"), "<tr>"))
+                 Assert.Equal(20, Count(Page("NOXX0029", "Detailed.html"), "<p>"))
+                 Assert.Equal("24", GetSetting("Hourly", "Count"))
              End Sub)
     End Sub
 

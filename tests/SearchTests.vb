@@ -1,5 +1,3 @@
-Imports System.Net
-
 Public Class SearchTests
 
     Private Shared Sub Press(ByVal target As Control, ByVal key As Keys)
@@ -43,13 +41,7 @@ Public Class SearchTests
                  Assert.Equal("0 cities found.", search.Status.Text)
                  Assert.False(search.MenuOK.Enabled)
 
-                 Dim proxy = WebRequest.DefaultWebProxy
-                 WebRequest.DefaultWebProxy = New WebProxy("http://127.0.0.1:9")
-                 Try
-                     search.ButtonSearch.PerformClick()
-                 Finally
-                     WebRequest.DefaultWebProxy = proxy
-                 End Try
+                 WithoutFeed(Sub() search.ButtonSearch.PerformClick())
                  Assert.Equal("Cannot find Internet connection!", search.Status.Text)
                  Assert.True(search.ButtonSearch.Enabled AndAlso search.SearchBox.Enabled)
                  search.Close()

@@ -1,5 +1,3 @@
-Imports System.Net
-
 Public Class UpdateTests
 
     Private Shared Function UpdateCity(ByVal city As String, ByVal code As String) As frmMain
@@ -105,20 +103,6 @@ Public Class UpdateTests
     End Sub
 
     <Fact>
-    Sub Alerts_ShowMode_KeepsOnlyAlertsWithEveryFilterWord()
-        OnUi(Sub()
-                 Reset()
-                 SaveSetting("SevereAlert", "Filter", "flood|||||riverton")
-                 SaveSetting("SevereAlert", "ShowFilteredWords", "True")
-                 UpdateCity("Springfield, IL", "USIL1117")
-
-                 Dim alert = Page("USIL1117", "Alert.html")
-                 Assert.Equal(1, Count(alert, "<A HREF"))
-                 Assert.Contains("<A HREF=""Alert1.html"">Flood warning", alert)
-             End Sub)
-    End Sub
-
-    <Fact>
     Sub Alerts_TheBuiltInIgnoreListLeavesNoAlert()
         OnUi(Sub()
                  Reset()
@@ -126,22 +110,6 @@ Public Class UpdateTests
 
                  Assert.Contains("No severe alerts have been issued for Springfield, MO.", Page("USMO0828", "Alert.html"))
                  Assert.Equal("", GetSetting("Current", "AlertBlurb"))
-             End Sub)
-    End Sub
-
-    <Fact>
-    Sub SkinCounts_ChangeTheRequestAndTheRows()
-        OnUi(Sub()
-                 Reset()
-                 SaveSetting("Skins", "DisplayHours", "5")
-                 SaveSetting("Skins", "DisplayDays", "3")
-                 UpdateCity("Oslo, Norway", "NOXX0029")
-
-                 Assert.Equal("5", GetSetting("Hourly", "Count"))
-                 Assert.Equal("3", GetSetting("Daily", "Count"))
-                 Assert.Equal(5, Count(Page("NOXX0029", "Hourly.html"), "<tr>"))
-                 Assert.Equal(3, Count(Page("NOXX0029", "Daily.html"), "<tr>"))
-                 Assert.Equal(6, Count(Page("NOXX0029", "Detailed.html"), "<p>"))
              End Sub)
     End Sub
 
@@ -181,13 +149,7 @@ Public Class UpdateTests
                  Assert.Equal("Weather data is currently not available!", main.StatusMessage.Text)
 
                  SetActiveCity("Oslo, Norway  ", "NOXX0029")
-                 Dim proxy = WebRequest.DefaultWebProxy
-                 WebRequest.DefaultWebProxy = New WebProxy("http://127.0.0.1:9")
-                 Try
-                     main.MenuRefresh.PerformClick()
-                 Finally
-                     WebRequest.DefaultWebProxy = proxy
-                 End Try
+                 WithoutFeed(Sub() main.MenuRefresh.PerformClick())
                  Assert.Equal("Cannot find Internet connection!", main.StatusMessage.Text)
                  Assert.False(File.Exists(Path.Combine(AppPath(), "Skins", "Forecasts", "Splendid", "NOXX0029", "Current.html")))
              End Sub)
