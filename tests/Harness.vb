@@ -80,6 +80,17 @@ Friend Module Harness
         Return main
     End Function
 
+    ''' <summary>
+    ''' Makes the city the only and active one, then presses Update in a new main window.
+    ''' </summary>
+    Function UpdateCity(ByVal city As String, ByVal code As String) As frmMain
+        SetCities(city & "  [" & code & "]")
+        SetActiveCity(city & "  ", code)
+        Dim main = NewMainWindow()
+        main.MenuRefresh.PerformClick()
+        Return main
+    End Function
+
     Function Page(ByVal code As String, ByVal name As String) As String
         Return File.ReadAllText(Path.Combine(AppPath(), "Skins", "Forecasts", "Splendid", code, name))
     End Function

@@ -1,13 +1,5 @@
 Public Class UpdateTests
 
-    Private Shared Function UpdateCity(ByVal city As String, ByVal code As String) As frmMain
-        SetCities(city & "  [" & code & "]")
-        SetActiveCity(city & "  ", code)
-        Dim main = NewMainWindow()
-        main.MenuRefresh.PerformClick()
-        Return main
-    End Function
-
     <Fact>
     Sub Update_WritesTheSixPagesOfTheActiveCity()
         OnUi(Sub()
