@@ -257,7 +257,9 @@ Public Class frmMain
         Select Case (e.KeyValue.ToString)
             Case 37, 39
                 ' 37 and 39 are the left and right arrow keys. A repeat of the same key within the
-                ' same clock second is ignored, so a held key doesn't race through the tabs.
+                ' same clock second is ignored, so a held key doesn't race through the tabs. The key
+                ' is handled here, so the tab strip doesn't move once more on the same press.
+                e.Handled = True
                 If (lastKeyDown = e.KeyValue) AndAlso DateDiff(DateInterval.Second, lastKeyTime, Date.Now) = 0 Then Exit Sub
                 lastKeyDown = e.KeyValue : lastKeyTime = Date.Now
             Case Else

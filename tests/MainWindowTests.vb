@@ -25,7 +25,8 @@ Public Class MainWindowTests
         OnUi(Sub()
                  Reset()
                  Dim main = NewMainWindow()
-                 Dim press = Sub(key As Keys) GetType(Form).GetMethod("OnKeyDown", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(main, {New KeyEventArgs(key)})
+                 ' A key press reaches the focused tab strip as a WM_KEYDOWN message, as a real one does.
+                 Dim press = Sub(key As Keys) GetType(TabControl).GetMethod("WndProc", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(main.Tabs, {Message.Create(main.Tabs.Handle, &H100, New IntPtr(key), IntPtr.Zero)})
 
                  main.Tabs.SelectedIndex = 2
                  Assert.Equal(2S, main.lastClickedTab)
