@@ -410,7 +410,7 @@ Partial Module modMisc
         If unitWind <> "mph" Then
 
             ' Compass directions end in N, E, S or W, so "... AT " catches forms like "WSW at 10".
-            ' The number after "at", up to the next space, is converted.
+            ' The number after "at", up to the next space, is converted, unless "mph" follows it.
             If InStr(1, DetailedText, "N AT ", CompareMethod.Text) <> 0 Then
 
                 DetailedText = ConvertDetailedWind(DetailedText, "N AT ", unitWind)
@@ -479,7 +479,11 @@ Partial Module modMisc
             endPoint = InStr(startPoint + Len(areaToConvert), detailedText, " ", CompareMethod.Binary)
             stringToConvert = Mid(detailedText, startPoint + Len(areaToConvert), endPoint - startPoint - Len(areaToConvert))
             convertedstring = stringToConvert
-            detailedText = Mid(detailedText, 1, startPoint + Len(areaToConvert) - 1) & ConvertWind(stringToConvert, unitWind) & " " & unitWind & Mid(detailedText, endPoint)
+            ' A lone speed ("E at 5 mph") is left to the " MPH" pass, which converts it and writes
+            ' the unit once.
+            If StrComp(Mid(detailedText, endPoint, 4), " MPH", CompareMethod.Text) <> 0 Then
+                detailedText = Mid(detailedText, 1, startPoint + Len(areaToConvert) - 1) & ConvertWind(stringToConvert, unitWind) & " " & unitWind & Mid(detailedText, endPoint)
+            End If
 
             startPoint = InStr(endPoint, detailedText, areaToConvert, CompareMethod.Text)
         Loop
