@@ -159,6 +159,7 @@ Public Class frmMain
             If currentFailed = True And hourlyFailed = True And dailyFailed = True Then
                 UpdateStatus("Could not retrieve weather!")
                 FreezeUpdateBar()
+                MenuRefresh.Enabled = True : MenuMenu.Enabled = True : Tabs.Enabled = True
                 Exit Sub
             End If
 

@@ -18,13 +18,14 @@ Partial Module modMisc
         objXML = New Xml.XmlDocument
 
         ' With On Error Resume Next, errors do not end the sub. The flag therefore stays True only
-        ' when the hbhf block is missing and the sub exits early.
+        ' when the hbhf block is missing or the data does not load as XML, and the sub exits early.
         hourlyFailed = True
 
         ' Text comparison is case-insensitive. Without an hbhf block, no setting is touched.
         If InStr(1, curData, "<hbhf>", CompareMethod.Text) = 0 Then Exit Sub
 
         objXML.LoadXml(PassedData)
+        If Err.Number <> 0 Then Exit Sub
 
         objNodeList = objXML.SelectNodes("/weather/loc/dnam")
         ' Both the hourly and daily readers write City, so whichever runs last wins.
@@ -217,6 +218,7 @@ Partial Module modMisc
         If InStr(1, curData, "<dayf>", CompareMethod.Text) = 0 Then Exit Sub
 
         objXML.LoadXml(passedData)
+        If Err.Number <> 0 Then Exit Sub
 
         objNodeList = objXML.SelectNodes("/weather/loc/dnam")
         If objNodeList.Count <> 0 Then SaveSetting("Current", "City", RemoveJunk(objNodeList(0).InnerText))

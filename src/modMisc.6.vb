@@ -171,6 +171,7 @@ Partial Module modMisc
         End If
 
         detailedXML.LoadXml(PassedData)
+        If Err.Number <> 0 Then Exit Sub
 
         Select Case True
             ' Any single non-imperial unit turns on conversion, because Select Case True runs the

@@ -75,6 +75,7 @@ Partial Module modMisc
         Dim line As String
 
         sr = New StreamReader(fileName)
+        If Err.Number <> 0 Then Exit Sub
 
         While sr.EndOfStream = False
             ' Pumps messages so the form stays responsive while a long file loads.
@@ -362,13 +363,14 @@ ErrHandler:     ' Error-handling routine.
         ' With no resolver, LoadXml does not fetch external DTDs or entities.
         anXML.XmlResolver = Nothing
 
-        ' This is set before any exit. Only the missing-<cc> exit leaves it True, because Resume
-        ' Next lets every other error fall through to the reset at the end.
+        ' This is set before any exit. Data without <cc>, or that does not load as XML, leaves it
+        ' True; Resume Next lets every later error fall through to the reset at the end.
         currentFailed = True
         If InStr(1, myDataToProcess, "<cc>", vbTextCompare) = 0 Then Exit Sub    ' Bad data
 
         'Load the XML file into the document
         anXML.LoadXml(PassedData)
+        If Err.Number <> 0 Then Exit Sub
 
         ' Written in the current culture's date format.
         SaveSetting("Current", "Downloaded", Date.Now.ToString)

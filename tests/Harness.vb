@@ -103,12 +103,42 @@ Friend Module Harness
     ''' Runs an action with the feed out of reach: its proxy points at a closed port.
     ''' </summary>
     Sub WithoutFeed(ByVal action As Action)
+        WithFeedAt(9, action)
+    End Sub
+
+    Private Sub WithFeedAt(ByVal port As Integer, ByVal action As Action)
         Dim proxy = Net.WebRequest.DefaultWebProxy
-        Net.WebRequest.DefaultWebProxy = New Net.WebProxy("http://127.0.0.1:9")
+        Net.WebRequest.DefaultWebProxy = New Net.WebProxy("http://127.0.0.1:" & port)
         Try
             action()
         Finally
             Net.WebRequest.DefaultWebProxy = proxy
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Runs an action with a feed that gives the same answer to every request.
+    ''' </summary>
+    Sub WithFeedAnswer(ByVal answer As String, ByVal action As Action)
+        Dim listener As New Net.HttpListener
+        listener.Prefixes.Add("http://*:8733/")
+        listener.Start()
+        Dim server As New Thread(Sub()
+                                     Try
+                                         Do
+                                             Dim context = listener.GetContext()
+                                             Dim bytes = Text.Encoding.UTF8.GetBytes(answer)
+                                             context.Response.OutputStream.Write(bytes, 0, bytes.Length)
+                                             context.Response.Close()
+                                         Loop
+                                     Catch ex As Exception
+                                     End Try
+                                 End Sub) With {.IsBackground = True}
+        server.Start()
+        Try
+            WithFeedAt(8733, action)
+        Finally
+            listener.Stop()
         End Try
     End Sub
 

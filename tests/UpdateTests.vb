@@ -150,6 +150,14 @@ Public Class UpdateTests
                  WithoutFeed(Sub() main.MenuRefresh.PerformClick())
                  Assert.Equal("Cannot find Internet connection!", main.StatusMessage.Text)
                  Assert.False(File.Exists(Path.Combine(AppPath(), "Skins", "Forecasts", "Splendid", "NOXX0029", "Current.html")))
+
+                 ' A feed that breaks off: no block loads, so nothing counts as updated.
+                 Dim broken = "<weather><loc id=""NOXX0029""><dnam>Oslo, Norway</dnam></loc><cc><tmp>40</tmp></cc><dayf><day t=""Tuesday"" dt=""Dec 15""></day></dayf><hbhf><hour c=""16""></hour></hbhf><dayd>"
+                 WithFeedAnswer(broken, Sub() main.MenuRefresh.PerformClick())
+                 Assert.Equal("Could not retrieve weather!", main.StatusMessage.Text)
+                 Assert.True(main.MenuRefresh.Enabled AndAlso main.MenuMenu.Enabled AndAlso main.Tabs.Enabled)
+                 ProcessDetailed(broken)
+                 Assert.True(detailedFailed)
              End Sub)
     End Sub
 
