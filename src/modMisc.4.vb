@@ -139,6 +139,8 @@ Partial Module modMisc
 
                     lngNext2 = lngEnd
                     lngEnd = InStr(CInt(lngNext2 + 1), s, "[/HOURLY LOOP]", CompareMethod.Text)
+                    ' A block with no closing tag is left as it is, and the passes end.
+                    If lngEnd = 0 Then Exit Do
 
                     ' Turns each [/TEMPLATE] into a separator before splitting, so
                     ' "[TEMPLATE]A[/TEMPLATE][TEMPLATE]B[/TEMPLATE]" gives "A", "B" and a trailing

@@ -83,6 +83,8 @@ Partial Module modMisc
                     ' From here et points at the closing tag, whose length of 13 is skipped when
                     ' the block is spliced out below.
                     et = InStr(CInt(lngMax), s, "[/DAILY LOOP]", CompareMethod.Text)
+                    ' A block with no closing tag is left as it is, and the passes end.
+                    If et = 0 Then Exit Do
                     ' The body is split into templates. [TEMPLATE] is dropped and [/TEMPLATE]
                     ' becomes the separator, and line breaks are removed. Text after the last
                     ' [/TEMPLATE] forms one extra, final element.

@@ -75,6 +75,8 @@ Partial Module modMisc
                     End If
                     pos3 = pos2
                     pos2 = VB.InStr(pos3, templatedata, "[/DETAILED LOOP]", CompareMethod.Text)
+                    ' A block with no closing tag is left as it is, and the passes end.
+                    If pos2 = 0 Then Exit Do
 
                     ' [/TEMPLATE] is swapped for a marker before splitting, so each template piece
                     ' becomes one array element. [TEMPLATE], line breaks and tabs are removed.
@@ -125,7 +127,7 @@ Partial Module modMisc
                     ' tags, is replaced by the generated text.
                     templatedata = Mid(templatedata, 1, pos1 - 1) & detailedData & Mid(templatedata, pos2 + 16)
                     ' Setting this to False makes another pass search for the next loop block. The
-                    ' Do loop ends only when no "[DETAILED LOOP " remains.
+                    ' Do loop ends when no "[DETAILED LOOP " remains, or at one with no closing tag.
                     tempBoolean = False
                 End If
             End If

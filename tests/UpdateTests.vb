@@ -87,6 +87,19 @@ Public Class UpdateTests
     End Sub
 
     <Fact>
+    Sub Templates_ALoopWithoutItsClosingTagIsLeftAsItIs()
+        OnUi(Sub()
+                 Reset()
+                 Dim hourly = "[HOURLY LOOP COUNT=2][TEMPLATE][HOURLY TEMP][/TEMPLATE]"
+                 Assert.Equal(hourly, ParseWeatherHourly(hourly))
+                 Dim daily = "[DAILY LOOP COUNT=2][TEMPLATE][DAILY HI][/TEMPLATE]"
+                 Assert.Equal(daily, ParseWeatherDaily(daily))
+                 Dim detailed = "[DETAILED LOOP COUNT=2][TEMPLATE][DETAILED DAY][/TEMPLATE]"
+                 Assert.Equal(detailed, ParseWeatherDetailed(detailed))
+             End Sub)
+    End Sub
+
+    <Fact>
     Sub Alerts_IgnoreMode_HidesAlertsWithAFilterWord_AndLinksTheShownText()
         OnUi(Sub()
                  Reset()
