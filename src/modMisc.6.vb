@@ -330,7 +330,7 @@ Partial Module modMisc
             End If
 
 
-            ipos = VB.InStr(1, DetailedText, "F.", CompareMethod.Text)
+            ipos = VB.InStr(1, DetailedText, "F.", CompareMethod.Binary)
             Do While ipos <> 0
 
                 DoEvents()
@@ -362,7 +362,7 @@ Partial Module modMisc
                 End If
 
                 'we need to recalculate endpos since our string length or IPOS must have changed
-                ipos = InStr(endpos, DetailedText, "F.", CompareMethod.Text)
+                ipos = InStr(endpos, DetailedText, "F.", CompareMethod.Binary)
             Loop
         End If
 

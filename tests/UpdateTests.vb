@@ -79,6 +79,8 @@ Public Class UpdateTests
                  Assert.Equal("101.6", ConvertBarometer("30", "kPa"))
                  Assert.Equal("1015.9", ConvertBarometer("30", "mb"))
                  Assert.Equal("30.5", ConvertPrecipitation("1.2", "mm"))
+                 SaveSetting("Conversion", "Temp", "C")
+                 Assert.Equal("Showers tapering off.&nbsp; Low 7°C.", ConvertDetailed("Showers tapering off. Low 45F."))
                  Assert.Equal("-9", ConvertTemp("15"))
                  SaveSetting("Conversion", "UseTenths", "True")
                  Assert.Equal("21.1", ConvertTemp("70"))
