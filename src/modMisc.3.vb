@@ -137,17 +137,19 @@ Partial Module modMisc
             showFilteredAlerts = False
         End If
 
-        ' Split on an empty string still yields one empty element, so one request with an empty
-        ' alertId is made.
         ProcessAlerts = Split(severeID, "|")
         N = UBound(ProcessAlerts) + 1
         ReDim Blurb(N)
         ReDim filterData(N)
 
+        ' An empty list or a download's failure text holds no alert ids to fetch.
         Select Case severeID
             Case "Cannot find weather.com!"
+                Exit Sub
             Case "Cannot find Internet connection!"
+                Exit Sub
             Case ""
+                Exit Sub
         End Select
 
         useFilter = False
@@ -163,8 +165,10 @@ Partial Module modMisc
 
             filterData(I) = DownloadData("http://desktopfw.weather.com/weather/alerts?alertId=" & ProcessAlerts(I))
             I1 = InStr(1, filterData(I), "<![CDATA[", CompareMethod.Binary)
+            ' A reply without the text, such as a download's failure text, shows no alert.
+            If I1 = 0 Then Continue For
             I2 = InStr(CInt(I1), filterData(I), "]", CompareMethod.Text)
-            filterData(I) = Mid(filterData(I), I1 + 9, I2 - I1 - 10)
+            filterData(I) = Mid(filterData(I), I1 + 9, I2 - I1 - 9)
 
             skipWord = False
             ' N is reused here; its earlier value only sized the arrays. Ignore matches are

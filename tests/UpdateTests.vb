@@ -123,6 +123,10 @@ Public Class UpdateTests
 
                  Assert.Contains("No severe alerts have been issued for Springfield, MO.", Page("USMO0828", "Alert.html"))
                  Assert.Equal("", GetSetting("Current", "AlertBlurb"))
+
+                 ' An alert whose text can't be fetched is not shown either.
+                 WithoutFeed(Sub() ProcessAlert("FLW001"))
+                 Assert.Equal("", GetSetting("Current", "AlertBlurb"))
              End Sub)
     End Sub
 
