@@ -25,7 +25,7 @@ Public Class frmCitySearch
         CitySearchList.Clear()
 
 
-        strHTML = DownloadData("http://desktopfw.weather.com/search/search?where=" & Replace(searchText, " ", "%20") & "&dwiam=&prod=desktop3")
+        strHTML = DownloadData("http://desktopfw.weather.com/search/search?where=" & Uri.EscapeDataString(searchText) & "&dwiam=&prod=desktop3")
 
         If InStr(strHTML, "<search ver") = 0 Then
             Select Case strHTML
@@ -82,7 +82,7 @@ Public Class frmCitySearch
 
     Private Sub CitySearchList_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles CitySearchList.KeyDown
         ' 13 is the Enter key.
-        If e.KeyValue = 13 Then
+        If e.KeyValue = 13 And MenuOk.Enabled Then
             SelectCity()
         End If
     End Sub

@@ -27,13 +27,14 @@ Public Class frmSearch
 
         ' iff cityArray was set before, clear it
         cityArray = Nothing
+        MenuOK.Enabled = False
 
         Status.Text = "Searching..."
         ' Lets "Searching..." repaint before the blocking download.
         DoEvents()
         CityList.Items.Clear()
 
-        CityText = DownloadData("http://desktopfw.weather.com/search/search?where=" & Replace(SearchBox.Text, " ", "%20") & "&dwiam=&prod=desktop3")
+        CityText = DownloadData("http://desktopfw.weather.com/search/search?where=" & Uri.EscapeDataString(SearchBox.Text) & "&dwiam=&prod=desktop3")
 
         ' A reply without "<search ver" is treated as an error message, not results.
         If InStr(CityText, "<search ver") = 0 Then
@@ -85,6 +86,8 @@ Public Class frmSearch
         End Select
 
 BackToNormal:
+        ' A reply that breaks off partway leaves no usable ids.
+        If Err.Number <> 0 Then CityList.Items.Clear() : Status.Text = "Could not retrieve search results!"
         If CityList.Items.Count <> 0 Then
             CityList.SelectedIndex = 0
         End If

@@ -64,6 +64,18 @@ Public Class SearchTests
                  Assert.True(answered.Value)
                  Assert.True(list.clickedOK)
                  Assert.Equal("NOXX0029", list.cityArray(list.CitySearchList.SelectedIndices(0)))
+
+                 ' With no city found, Enter takes no choice, as OK can't.
+                 Dim none As New frmCitySearch With {.searchText = "Atlantis"}
+                 Dim cancelled = WhenOpen(Function(f) f Is none,
+                     Sub(f)
+                         Press(none.CitySearchList, Keys.Enter)
+                         none.MenuCancel.PerformClick()
+                     End Sub)
+                 none.ShowDialog()
+                 Assert.True(cancelled.Value)
+                 Assert.Equal("0 cities found.", none.CitySearchLabel.Text)
+                 Assert.False(none.clickedOK)
              End Sub)
     End Sub
 
