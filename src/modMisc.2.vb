@@ -404,7 +404,9 @@ Partial Module modMisc
         ' Any failure to open or read, such as a missing file, returns "" instead of raising.
         Try
             objReader = New IO.StreamReader(filePath)
-            Return objReader.ReadToEnd
+            Using objReader
+                Return objReader.ReadToEnd
+            End Using
         Catch ex As Exception
             Return ""
         End Try

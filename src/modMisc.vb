@@ -91,12 +91,13 @@ Partial Module modMisc
     End Sub
 
     Public Sub Timeout(ByVal Duration)
-        Dim Start As Long
+        Dim Start As Double
 
         Start = DateAndTime.Timer ' Set start time.
         ' Busy-waits for Duration seconds of the system Timer while pumping messages, so other
-        ' events can run during the wait.
-        Do While DateAndTime.Timer - Start < Duration
+        ' events can run during the wait. The Timer restarts at midnight, so the elapsed time is
+        ' taken modulo a day.
+        Do While (DateAndTime.Timer - Start + 86400) Mod 86400 < Duration
             DoEvents() 'Yield to other processes.
         Loop
     End Sub
