@@ -464,7 +464,7 @@ Partial Module modMisc
         End If
 
         If InStr(1, dummyLine, "[SUNRISE AMPM]") <> 0 Then
-            dummyLine = Replace(dummyLine, "[SUNRISE AMPM]", ConvertTime(GetTagAny("Current", "Rise"), True))
+            dummyLine = Replace(dummyLine, "[SUNRISE AMPM]", GetTagAny("Current", "Rise"))
         End If
 
         If InStr(1, dummyLine, "[SUNSET]") <> 0 Then
@@ -472,7 +472,7 @@ Partial Module modMisc
         End If
 
         If InStr(1, dummyLine, "[SUNSET AMPM]") <> 0 Then
-            dummyLine = Replace(dummyLine, "[SUNSET AMPM]", ConvertTime(GetTagAny("Current", "Set"), True))
+            dummyLine = Replace(dummyLine, "[SUNSET AMPM]", GetTagAny("Current", "Set"))
         End If
 
         If InStr(1, dummyLine, "[TEMP]") <> 0 Then

@@ -107,11 +107,11 @@ Partial Module modMisc
                     Select Case lngTag
                         Case Is > 0
                             ' Two digits are read unless a "]" follows the first one. "COUNT=11
-                            ' START=2]" gives 11, "COUNT=5]" gives 5, and "*" is recognised only
-                            ' as "COUNT=*]".
+                            ' START=2]" gives 11, "COUNT=5]" gives 5, and "*" takes the count of
+                            ' hours.
                             Select Case Mid(sPart, CInt(lngTag + 7), 1)
                                 Case Is <> "]"
-                                    lngCount = Mid(sPart, CInt(lngTag + 6), 2)
+                                    If Mid(sPart, CInt(lngTag + 6), 1) = "*" Then lngCount = GetSetting("Hourly", "Count") Else lngCount = Mid(sPart, CInt(lngTag + 6), 2)
                                 Case Else
                                     Select Case Mid(sPart, CInt(lngTag + 6), 1)
                                         Case "*"

@@ -51,10 +51,10 @@ Partial Module modMisc
                     lngX = InStr(1, s2, "COUNT=")
                     If lngX > 0 Then
                         ' The value after "COUNT=" is one or two characters. If the second
-                        ' character is not "]", both are read: "COUNT=10]" gives 10 and "COUNT=5]"
-                        ' gives 5. "COUNT=*]" and a missing COUNT both take the user's daily count
-                        ' setting.
-                        Select Case Mid(s2, CInt(lngX + 7), 1) <> "]"
+                        ' character is not "]" and the first not "*", both are read: "COUNT=10]"
+                        ' gives 10 and "COUNT=5]" gives 5. "COUNT=*" and a missing COUNT both take
+                        ' the user's daily count setting.
+                        Select Case Mid(s2, CInt(lngX + 7), 1) <> "]" And Mid(s2, CInt(lngX + 6), 1) <> "*"
                             Case True
                                 count = CInt(Mid(s2, CInt(lngX + 6), 2))
                             Case False
@@ -153,13 +153,13 @@ Partial Module modMisc
                             s3 = Replace(s3, "[DAILY SUNRISE]", ConvertTime(GetTagAny("Daily", "Rise" & CInt(lngX + daystart - 1)), False))
                         End If
                         If InStr(1, s3, "[DAILY SUNRISE AMPM]", CompareMethod.Binary) Then
-                            s3 = Replace(s3, "[DAILY SUNRISE AMPM]", ConvertTime(GetTagAny("Daily", "Rise" & CInt(lngX + daystart - 1)), False))
+                            s3 = Replace(s3, "[DAILY SUNRISE AMPM]", GetTagAny("Daily", "Rise" & CInt(lngX + daystart - 1)))
                         End If
                         If InStr(1, s3, "[DAILY SUNSET]", CompareMethod.Binary) Then
                             s3 = Replace(s3, "[DAILY SUNSET]", ConvertTime(GetTagAny("Daily", "Set" & CInt(lngX + daystart - 1)), False))
                         End If
                         If InStr(1, s3, "[DAILY SUNSET AMPM]", CompareMethod.Binary) Then
-                            s3 = Replace(s3, "[DAILY SUNSET AMPM]", ConvertTime(GetTagAny("Daily", "Set" & CInt(lngX + daystart - 1)), False))
+                            s3 = Replace(s3, "[DAILY SUNSET AMPM]", GetTagAny("Daily", "Set" & CInt(lngX + daystart - 1)))
                         End If
                         If InStr(1, s3, "[DAILY WIND FULL DAY]", CompareMethod.Binary) Then
                             s3 = Replace(s3, "[DAILY WIND FULL DAY]", GetTagWind("Daily", "1" & Val(CInt(lngX + daystart - 1)), True, True, True))

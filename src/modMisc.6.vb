@@ -46,9 +46,9 @@ Partial Module modMisc
                     tempPos1 = VB.InStr(1, tempString, "COUNT=", CompareMethod.Binary)
                     If tempPos1 > 0 Then
                         ' If the character after the first digit is not "]", the value has two
-                        ' digits. "COUNT=12]" gives 12, "COUNT=5]" gives 5, and "COUNT=*]" uses
+                        ' digits. "COUNT=12]" gives 12, "COUNT=5]" gives 5, and "COUNT=*" uses
                         ' the stored day-part count. At most two digits are read.
-                        Select Case VB.Mid(tempString, tempPos1 + 7, 1) <> "]"
+                        Select Case VB.Mid(tempString, tempPos1 + 7, 1) <> "]" And VB.Mid(tempString, tempPos1 + 6, 1) <> "*"
                             Case True
                                 loops = CInt(VB.Mid(tempString, tempPos1 + 6, 2))
                             Case Else
