@@ -320,7 +320,7 @@ ErrHandler:     ' Error-handling routine.
         ' For example, "3/2/1" becomes "D/M/Y".
         tmpStr = Replace(Replace(Replace(tmpStr, "1", "Y"), "2", "M"), "3", "D")
         Select Case tmpStr
-            Case "MDY"
+            Case "M/D/Y"
                 ConvertDateToRegionalDate = usDate
             Case Else
                 'Takes the usDate string and puts the date parts into array

@@ -25,7 +25,7 @@ Public Class OptionsTests
                  Assert.Equal("True", GetSetting("General", "LastUpdated"))
                  UpdateCity("Oslo, Norway", "NOXX0029")
                  Dim current = Page("NOXX0029", "Current.html")
-                 Assert.Contains("Updated 12/15/2026 @ 1550<BR>", current)
+                 Assert.Contains("Updated 12/15/26 @ 1550<BR>", current)
                  Assert.Contains("Downloaded " & Date.Today.ToString("MM/dd/yyyy") & " ", current)
                  Assert.Contains("<td>Tue 1600</td>", Page("NOXX0029", "Hourly.html"))
              End Sub)

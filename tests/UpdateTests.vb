@@ -13,7 +13,7 @@ Public Class UpdateTests
                  Assert.Contains("Temperature: 68&deg;F", current)
                  Assert.Contains("Wind: W 12 mph gusting to 20 mph", current)
                  Assert.Contains("Barometer: 30.12 inches and rising", current)
-                 Assert.Contains("Updated 12/15/2026 @ 3:50 PM", current)
+                 Assert.Contains("Updated 12/15/26 @ 3:50 PM", current)
                  Dim hourly = Page("USIL1117", "Hourly.html")
                  Assert.Equal(12, Count(hourly, "<tr>"))
                  Assert.Contains("<td>Tue 4 PM</td>", hourly)
