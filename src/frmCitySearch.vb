@@ -6,7 +6,7 @@ Public Class frmCitySearch
     ''' </summary>
     Public clickedOK As Boolean = False
 
-    Private Sub MenuItem1_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuCancel.Click
+    Private Sub MenuCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuCancel.Click
         Close()
     End Sub
 

@@ -303,7 +303,7 @@ Public Class frmMain
         frmOptionAux.Dispose()
     End Sub
 
-    Private Sub TabControl1_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Tabs.SelectedIndexChanged
+    Private Sub Tabs_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Tabs.SelectedIndexChanged
         ' frmMainOpen is set at the end of Load, so tab changes before then neither reload nor
         ' record a tab. Both statements after Then are conditional.
         If (frmMainOpen) Then ReloadWebBrowser() : lastClickedTab = Tabs.SelectedIndex

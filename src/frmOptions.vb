@@ -528,18 +528,18 @@ Public Class frmOptions
         changedUnits = frmOptionsOpen
     End Sub
 
-    Private Sub CheckBox1_CheckStateChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles CheckBoxDisplayDegrees.CheckStateChanged
+    Private Sub CheckBoxDisplayDegrees_CheckStateChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles CheckBoxDisplayDegrees.CheckStateChanged
         changedUnits = frmOptionsOpen
     End Sub
 
-    Private Sub CheckBox2_CheckStateChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles CheckBoxDisplayTenths.CheckStateChanged
+    Private Sub CheckBoxDisplayTenths_CheckStateChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles CheckBoxDisplayTenths.CheckStateChanged
         changedUnits = frmOptionsOpen
     End Sub
 
     ''' <summary>
     ''' Reselecting the original city does not clear flags already set by an earlier change.
     ''' </summary>
-    Private Sub ComboBox1_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ComboCity.SelectedIndexChanged
+    Private Sub ComboCity_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ComboCity.SelectedIndexChanged
         If frmOptionsOpen Then
             If Not originalCity = ComboCity.Text Then
                 changedCities = True
@@ -553,7 +553,7 @@ Public Class frmOptions
     ''' [12345]". Cancel returns "", which adds nothing. The CityCode setting is written at once,
     ''' not on close.
     ''' </summary>
-    Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonAddCode.Click
+    Private Sub ButtonAddCode_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonAddCode.Click
         Dim strCC As String
         strCC = InputBox("Enter the 5-digit US zip code (e.g. 17112) -OR- Weather.com city code (e.g. USPA0679) of the city to add.", "Weather Watcher")
         If Len(strCC) Then
@@ -575,7 +575,7 @@ Public Class frmOptions
     ''' skin folder. The folder deletion happens immediately, even though the list itself is saved
     ''' only on close.
     ''' </summary>
-    Private Sub Button4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonRemoveCity.Click
+    Private Sub ButtonRemoveCity_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonRemoveCity.Click
 
         Dim intFind As Int16
         Dim intEnd As Int16
@@ -734,11 +734,11 @@ Public Class frmOptions
         End If
     End Sub
 
-    Private Sub RadioButton1_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RadioFilterIgnore.CheckedChanged
+    Private Sub RadioFilterIgnore_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RadioFilterIgnore.CheckedChanged
         changedAlerts = frmOptionsOpen
     End Sub
 
-    Private Sub RadioButton2_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RadioFilterShow.CheckedChanged
+    Private Sub RadioFilterShow_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RadioFilterShow.CheckedChanged
         changedAlerts = frmOptionsOpen
     End Sub
 

@@ -7,7 +7,7 @@ Public Class frmSearch
     Public clickedOK As Boolean = False
 
 #Region "Menu"
-    Private Sub MenuItem2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuCancel.Click
+    Private Sub MenuCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuCancel.Click
         Me.Close()
     End Sub
 #End Region
