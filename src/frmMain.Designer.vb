@@ -23,13 +23,13 @@ Partial Class frmMain
         Me.mainMenu1 = New System.Windows.Forms.MainMenu()
         Me.MenuRefresh = New System.Windows.Forms.MenuItem()
         Me.MenuMenu = New System.Windows.Forms.MenuItem()
-        Me.MenuItem1 = New System.Windows.Forms.MenuItem()
+        Me.MenuOptions = New System.Windows.Forms.MenuItem()
         Me.MenuChangeActiveCity = New System.Windows.Forms.MenuItem()
-        Me.MenuItem8 = New System.Windows.Forms.MenuItem()
+        Me.MenuAddNewCity = New System.Windows.Forms.MenuItem()
         Me.MenuItem6 = New System.Windows.Forms.MenuItem()
-        Me.MenuItem5 = New System.Windows.Forms.MenuItem()
+        Me.MenuAbout = New System.Windows.Forms.MenuItem()
         Me.MenuItem3 = New System.Windows.Forms.MenuItem()
-        Me.MenuItem4 = New System.Windows.Forms.MenuItem()
+        Me.MenuExit = New System.Windows.Forms.MenuItem()
         Me.WebBrowser = New System.Windows.Forms.WebBrowser()
         Me.Tabs = New System.Windows.Forms.TabControl()
         Me.TabCurrent = New System.Windows.Forms.TabPage()
@@ -59,42 +59,42 @@ Partial Class frmMain
         '
         'MenuMenu
         '
-        Me.MenuMenu.MenuItems.Add(Me.MenuItem1)
+        Me.MenuMenu.MenuItems.Add(Me.MenuOptions)
         Me.MenuMenu.MenuItems.Add(Me.MenuChangeActiveCity)
         Me.MenuMenu.MenuItems.Add(Me.MenuItem6)
-        Me.MenuMenu.MenuItems.Add(Me.MenuItem5)
+        Me.MenuMenu.MenuItems.Add(Me.MenuAbout)
         Me.MenuMenu.MenuItems.Add(Me.MenuItem3)
-        Me.MenuMenu.MenuItems.Add(Me.MenuItem4)
+        Me.MenuMenu.MenuItems.Add(Me.MenuExit)
         Me.MenuMenu.Text = "Menu"
         '
-        'MenuItem1
+        'MenuOptions
         '
-        Me.MenuItem1.Text = "Options"
+        Me.MenuOptions.Text = "Options"
         '
         'MenuChangeActiveCity
         '
-        Me.MenuChangeActiveCity.MenuItems.Add(Me.MenuItem8)
+        Me.MenuChangeActiveCity.MenuItems.Add(Me.MenuAddNewCity)
         Me.MenuChangeActiveCity.Text = "Change Active City"
         '
-        'MenuItem8
+        'MenuAddNewCity
         '
-        Me.MenuItem8.Text = "Add New City..."
+        Me.MenuAddNewCity.Text = "Add New City..."
         '
         'MenuItem6
         '
         Me.MenuItem6.Text = "-"
         '
-        'MenuItem5
+        'MenuAbout
         '
-        Me.MenuItem5.Text = "About"
+        Me.MenuAbout.Text = "About"
         '
         'MenuItem3
         '
         Me.MenuItem3.Text = "-"
         '
-        'MenuItem4
+        'MenuExit
         '
-        Me.MenuItem4.Text = "Exit"
+        Me.MenuExit.Text = "Exit"
         '
         'WebBrowser
         '
@@ -226,12 +226,12 @@ Partial Class frmMain
     End Sub
     Friend WithEvents MenuRefresh As System.Windows.Forms.MenuItem
     Friend WithEvents MenuMenu As System.Windows.Forms.MenuItem
-    Friend WithEvents MenuItem5 As System.Windows.Forms.MenuItem
+    Friend WithEvents MenuAbout As System.Windows.Forms.MenuItem
     Friend WithEvents MenuItem3 As System.Windows.Forms.MenuItem
-    Friend WithEvents MenuItem4 As System.Windows.Forms.MenuItem
+    Friend WithEvents MenuExit As System.Windows.Forms.MenuItem
     Friend WithEvents MenuChangeActiveCity As System.Windows.Forms.MenuItem
     Friend WithEvents MenuItem6 As System.Windows.Forms.MenuItem
-    Friend WithEvents MenuItem1 As System.Windows.Forms.MenuItem
+    Friend WithEvents MenuOptions As System.Windows.Forms.MenuItem
     Friend WithEvents WebBrowser As System.Windows.Forms.WebBrowser
     Friend WithEvents Tabs As System.Windows.Forms.TabControl
     Friend WithEvents TabCurrent As System.Windows.Forms.TabPage
@@ -242,7 +242,7 @@ Partial Class frmMain
     Friend WithEvents StatusInnerPanel As System.Windows.Forms.Panel
     Friend WithEvents UpdateBar As System.Windows.Forms.ProgressBar
     Friend WithEvents StatusMessage As System.Windows.Forms.Label
-    Friend WithEvents MenuItem8 As System.Windows.Forms.MenuItem
+    Friend WithEvents MenuAddNewCity As System.Windows.Forms.MenuItem
     Friend WithEvents TabDetailed As System.Windows.Forms.TabPage
     Friend WithEvents HScrollBar1 As System.Windows.Forms.HScrollBar
     Friend WithEvents TabMaps As System.Windows.Forms.TabPage

@@ -73,11 +73,11 @@ Public Class frmMain
         UpdateBar.Value = UpdateBar.Value + 1
     End Sub
 
-    Private Sub MenuItem4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem4.Click
+    Private Sub MenuExit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuExit.Click
         Application.Exit()
     End Sub
 
-    Private Sub MenuItem5_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem5.Click
+    Private Sub MenuAbout_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuAbout.Click
         MsgBox( _
             "Weather Watcher 1.0.17" + vbNewLine + _
             "Mobile Edition" + vbNewLine + vbNewLine + _
@@ -295,7 +295,7 @@ Public Class frmMain
         frmMainOpen = True
     End Sub
 
-    Private Sub MenuItem1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem1.Click
+    Private Sub MenuOptions_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuOptions.Click
         Dim frmOptionAux As New frmOptions
         frmOptionAux.ShowDialog()
 
@@ -309,7 +309,7 @@ Public Class frmMain
         If (frmMainOpen) Then ReloadWebBrowser() : lastClickedTab = Tabs.SelectedIndex
     End Sub
 
-    Private Sub MenuItem8_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem8.Click
+    Private Sub MenuAddNewCity_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuAddNewCity.Click
         Dim frmOptionAux As New frmOptions
         ' Tab 1 of the options dialog is where new cities are added.
         frmOptionAux.Tabs.SelectedIndex = 1 : frmOptionAux.ShowDialog()

@@ -68,7 +68,7 @@ Partial Class frmOptions
         Me.Label7 = New System.Windows.Forms.Label()
         Me.ComboForecastSkins = New System.Windows.Forms.ComboBox()
         Me.TabData = New System.Windows.Forms.TabPage()
-        Me.Button1 = New System.Windows.Forms.Button()
+        Me.ButtonClearStats = New System.Windows.Forms.Button()
         Me.ListView = New System.Windows.Forms.ListView()
         Me.ColumnHeader1 = New System.Windows.Forms.ColumnHeader()
         Me.ColumnHeader2 = New System.Windows.Forms.ColumnHeader()
@@ -612,22 +612,22 @@ Partial Class frmOptions
         'TabData
         '
         Me.TabData.AutoScroll = True
-        Me.TabData.Controls.Add(Me.Button1)
+        Me.TabData.Controls.Add(Me.ButtonClearStats)
         Me.TabData.Controls.Add(Me.ListView)
         Me.TabData.Location = New System.Drawing.Point(0, 0)
         Me.TabData.Name = "TabData"
         Me.TabData.Size = New System.Drawing.Size(240, 245)
         Me.TabData.Text = "Data"
         '
-        'Button1
+        'ButtonClearStats
         '
-        Me.Button1.Anchor = CType((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.Button1.Font = New System.Drawing.Font("Tahoma", 8.0!, System.Drawing.FontStyle.Bold)
-        Me.Button1.Location = New System.Drawing.Point(143, 104)
-        Me.Button1.Name = "Button1"
-        Me.Button1.Size = New System.Drawing.Size(90, 20)
-        Me.Button1.TabIndex = 6
-        Me.Button1.Text = "Clear Stats"
+        Me.ButtonClearStats.Anchor = CType((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+        Me.ButtonClearStats.Font = New System.Drawing.Font("Tahoma", 8.0!, System.Drawing.FontStyle.Bold)
+        Me.ButtonClearStats.Location = New System.Drawing.Point(143, 104)
+        Me.ButtonClearStats.Name = "ButtonClearStats"
+        Me.ButtonClearStats.Size = New System.Drawing.Size(90, 20)
+        Me.ButtonClearStats.TabIndex = 6
+        Me.ButtonClearStats.Text = "Clear Stats"
         '
         'ListView
         '
@@ -735,7 +735,7 @@ Partial Class frmOptions
     Friend WithEvents ButtonFilterAdd As System.Windows.Forms.Button
     Friend WithEvents ListFilter As System.Windows.Forms.ListBox
     Friend WithEvents TabData As System.Windows.Forms.TabPage
-    Friend WithEvents Button1 As System.Windows.Forms.Button
+    Friend WithEvents ButtonClearStats As System.Windows.Forms.Button
     Friend WithEvents ListView As System.Windows.Forms.ListView
     Friend WithEvents ColumnHeader1 As System.Windows.Forms.ColumnHeader
     Friend WithEvents ColumnHeader2 As System.Windows.Forms.ColumnHeader

@@ -746,7 +746,7 @@ Public Class frmOptions
     ''' Clears the statistics in the settings at once rather than on close, then shows the same
     ''' three rows at zero.
     ''' </summary>
-    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
+    Private Sub ButtonClearStats_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonClearStats.Click
         SaveSetting("Data", "Today", "0")
         SaveSetting("Data", "ThisMonth", "0")
         SaveSetting("Data", "LastMonth", "0")

@@ -72,10 +72,10 @@ Public Class MainWindowTests
                  Reset()
                  Dim main = NewMainWindow()
                  Dim about = AnswerBox("OK")
-                 main.MenuItem5.PerformClick()
+                 main.MenuAbout.PerformClick()
                  Assert.True(about.Value)
 
-                 Dim exitClicked = WhenOpen(Function(f) f Is main, Sub(f) main.MenuItem4.PerformClick())
+                 Dim exitClicked = WhenOpen(Function(f) f Is main, Sub(f) main.MenuExit.PerformClick())
                  Application.Run(main)
                  Assert.True(exitClicked.Value)
                  Assert.False(main.Visible)

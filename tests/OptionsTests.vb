@@ -70,7 +70,7 @@ Public Class OptionsTests
                          ClickOn(options.CheckBoxAutoUpdate)
                          options.Close()
                      End Sub)
-                 main.MenuItem8.PerformClick()
+                 main.MenuAddNewCity.PerformClick()
 
                  Assert.True(seen.Value AndAlso cancelled.Value AndAlso searched.Value AndAlso added.Value AndAlso edited.Value AndAlso removed.Value)
                  Assert.Equal({"Oslo  [NOXX0029]"}, File.ReadAllLines(Path.Combine(AppPath(), "CityCode.cmb")))
@@ -193,7 +193,7 @@ Public Class OptionsTests
                  Dim shown = Function() options.ListView.Items.Cast(Of ListViewItem).Select(Function(i) i.Text & ": " & i.SubItems(1).Text).ToArray()
                  Assert.Equal({"Today: 300 KB", "This Month: 1.5 MB", "Last Month: 0 KB"}, shown())
                  options.Tabs.SelectedIndex = 6
-                 options.Button1.PerformClick()
+                 options.ButtonClearStats.PerformClick()
                  Assert.Equal({"Today: 0 KB", "This Month: 0 KB", "Last Month: 0 KB"}, shown())
                  Assert.Equal("0", GetSetting("Data", "ThisMonth"))
                  options.Close()
