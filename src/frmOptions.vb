@@ -334,13 +334,13 @@ Public Class frmOptions
 
         If diSkins.Exists Then
             For Each di In diSkins.GetDirectories()
-                ComboForecastSkins.Items.Add(di.Name.ToString)
+                ComboForecastSkins.Items.Add(di.Name)
             Next
         End If
 
         If diIcons.Exists Then
             For Each di In diIcons.GetDirectories()
-                ComboForecastIcons.Items.Add(di.Name.ToString)
+                ComboForecastIcons.Items.Add(di.Name)
             Next
         End If
 
@@ -426,7 +426,6 @@ Public Class frmOptions
                     strNewCityName = strNewCityName & "  [" & strNewCityCode & "]"
                 End If
             End If
-            Dim strOldCityName As String = strNewCityName
             ' Text before "[" becomes the name, keeping any trailing spaces, and the text inside
             ' the brackets becomes the code. "Springfield  [12345]" gives "Springfield  " and
             ' "12345". Text with no "[" is saved as both name and code.
@@ -623,7 +622,7 @@ Public Class frmOptions
             For Each diFolder In diForecasts.GetDirectories
                 ' Errors are caught per folder, so one failed delete does not stop the rest.
                 Try
-                    diSkins = New System.IO.DirectoryInfo(AppPath() & "\Skins\Forecasts\" & diFolder.Name.ToString & "\" & strCity)
+                    diSkins = New System.IO.DirectoryInfo(AppPath() & "\Skins\Forecasts\" & diFolder.Name & "\" & strCity)
                     If diSkins.Exists Then diSkins.Delete(True)
                 Catch ex As Exception
                 End Try

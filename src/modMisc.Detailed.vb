@@ -1,9 +1,6 @@
 Option Strict Off
 Option Explicit On
 Imports VB = Microsoft.VisualBasic
-Imports Microsoft.VisualBasic.Compatibility
-Imports System.Drawing.Imaging
-Imports System.Drawing.Drawing2D
 Imports System.Xml
 Partial Module modMisc
 
@@ -235,7 +232,7 @@ Partial Module modMisc
             Next
         Next
         'save the total number of day parts
-        SaveSetting("Detailed", "Count", CStr(Val(i)))
+        SaveSetting("Detailed", "Count", CStr(i))
 
         'this does finally
         detailedFailed = False
@@ -247,9 +244,7 @@ Partial Module modMisc
 
         Dim ipos As Integer
         Dim endpos As Integer
-        Dim Tempdata As String
         Dim TempString As String
-        Dim ConvertedString As String
         Dim unitTemp As String
         Dim unitWind As String
         Dim unitPrecip As String
@@ -345,11 +340,9 @@ Partial Module modMisc
                     'get the temp range
                     TempString = Mid(DetailedText, endpos + 1, ipos - endpos - 1)
 
-                    Tempdata = TempString
-
                     Select Case unitTemp
                         Case "C"
-                            TempString = ConvertTemp(Tempdata) & "°C"
+                            TempString = ConvertTemp(TempString) & "°C"
                         Case "F"
                             TempString = TempString & "°F"
                     End Select
@@ -470,7 +463,6 @@ Partial Module modMisc
         Dim startPoint As Integer
         Dim endPoint As Integer
         Dim stringToConvert As String
-        Dim convertedstring As String
 
         startPoint = InStr(1, detailedText, areaToConvert, CompareMethod.Text)
 
@@ -481,7 +473,6 @@ Partial Module modMisc
             ' that space.
             endPoint = InStr(startPoint + Len(areaToConvert), detailedText, " ", CompareMethod.Binary)
             stringToConvert = Mid(detailedText, startPoint + Len(areaToConvert), endPoint - startPoint - Len(areaToConvert))
-            convertedstring = stringToConvert
             ' A lone speed ("E at 5 mph") is left to the " MPH" pass, which converts it and writes
             ' the unit once.
             If StrComp(Mid(detailedText, endPoint, 4), " MPH", CompareMethod.Text) <> 0 Then
@@ -678,7 +669,7 @@ Partial Module modMisc
                 '11 (Violent Storm) 63.2 - 75.0 mph 103-120 kph 28.5 - 32.6 mps 34.5 - 40.3 kt 
                 '12 (Hurricane)  over 75.0 mph over 120 kph over 32.6 mps over 40.3 kt 
 
-                tempSingle = Val(CDbl(wind) * 1.60934708788644 * 0.2777777777777778)
+                tempSingle = CDbl(wind) * 1.60934708788644 * 0.2777777777777778
                 ' The value is rounded to one decimal before classifying, to match the m/s column
                 ' of the table. Example: 20 mph gives 8.94 m/s, rounded to 8.9, which is force 5.
                 tempSingle = CDbl(RemovePeriods(Format(tempSingle, "###,###.#")))

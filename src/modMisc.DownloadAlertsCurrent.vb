@@ -2,12 +2,8 @@ Option Strict Off
 Option Explicit On
 
 Imports System.Net
-Imports System.Threading
 Imports VB = Microsoft.VisualBasic
 Imports System.IO
-Imports Microsoft.Win32
-Imports System
-Imports System.Windows.Forms
 
 Partial Module modMisc
 

@@ -1,6 +1,5 @@
 Option Explicit On
 
-Imports System.Runtime.InteropServices
 Partial Module modMisc
 #Region "Weather Parse Routines"
     ''' <summary>

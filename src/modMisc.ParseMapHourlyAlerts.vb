@@ -19,7 +19,7 @@ Partial Module modMisc
         ' than reusing a cached one.
         randNum = rand.Next
 
-        mapSize = GetSetting("Map", "Width").ToString
+        mapSize = GetSetting("Map", "Width")
         ' An unset width falls back to 210. The same value is used for both sides, giving a square
         ' map.
         If Len(mapSize) = 0 Then mapSize = "210"
@@ -37,7 +37,7 @@ Partial Module modMisc
 
     Sub KillLocalAlertFiles()
         Dim i As Integer = 1
-        Dim cityCode As Object
+        Dim cityCode As String
         Dim directory As String
         cityCode = GetSetting("ActiveCity", "Code")
         directory = (AppPath() & "\Skins\Forecasts\" & GetForecastsSkin() & "\") & cityCode
@@ -76,7 +76,7 @@ Partial Module modMisc
         d = New IO.DirectoryInfo(AppPath() & "/Skins/Icons/" & strIconSet)
         arrFiles = d.GetFiles("*.*")
         For Each file In arrFiles
-            fileName = file.Name.ToString
+            fileName = file.Name
             ' The extension includes its dot, as in ".png". It is taken from whichever file the
             ' folder lists first, so every icon in a set must share one extension. An empty folder
             ' leaves it as "".
@@ -168,11 +168,11 @@ Partial Module modMisc
                         If InStr(1, strTemplate, "[HOURLY TEMP]") Then strTemplate = Replace(strTemplate, "[HOURLY TEMP]", GetTagTemp("Hourly", "Temp" & CStr(lngNext2 + lngCountStart - 1), True, ""))
                         If InStr(1, strTemplate, "[HOURLY TEMP RETURN]") Then strTemplate = Replace(strTemplate, "[HOURLY TEMP RETURN]", GetTagTemp("Hourly", "Temp" & CStr(lngNext2 + lngCountStart - 1), True, "Return"))
                         If InStr(1, strTemplate, "[HOURLY TEMP PARENS]") Then strTemplate = Replace(strTemplate, "[HOURLY TEMP PARENS]", GetTagTemp("Hourly", "Temp" & CStr(lngNext2 + lngCountStart - 1), True, "Parens"))
-                        If InStr(1, strTemplate, "[HOURLY WIND FULL]") Then strTemplate = Replace(strTemplate, "[HOURLY WIND FULL]", GetTagWind("Hourly", CStr(Val(lngNext2 + lngCountStart - 1)), True, True, True))
-                        If InStr(1, strTemplate, "[HOURLY WIND]") Then strTemplate = Replace(strTemplate, "[HOURLY WIND]", GetTagWind("Hourly", CStr(Val(lngNext2 + lngCountStart - 1)), True, False, False))
-                        If InStr(1, strTemplate, "[HOURLY WIND PLAIN]") Then strTemplate = Replace(strTemplate, "[HOURLY WIND PLAIN]", GetTagWind("Hourly", CStr(Val(lngNext2 + lngCountStart - 1)), False, False, False))
-                        If InStr(1, strTemplate, "[HOURLY WIND NO DIRECTION]") Then strTemplate = Replace(strTemplate, "[HOURLY WIND NO DIRECTION]", GetTagWind("Hourly", CStr(Val(lngNext2 + lngCountStart - 1)), True, False, True))
-                        If InStr(1, strTemplate, "[HOURLY WIND NO GUST]") Then strTemplate = Replace(strTemplate, "[HOURLY WIND NO GUST]", GetTagWind("Hourly", CStr(Val(lngNext2 + lngCountStart - 1)), True, True, False))
+                        If InStr(1, strTemplate, "[HOURLY WIND FULL]") Then strTemplate = Replace(strTemplate, "[HOURLY WIND FULL]", GetTagWind("Hourly", CStr(lngNext2 + lngCountStart - 1), True, True, True))
+                        If InStr(1, strTemplate, "[HOURLY WIND]") Then strTemplate = Replace(strTemplate, "[HOURLY WIND]", GetTagWind("Hourly", CStr(lngNext2 + lngCountStart - 1), True, False, False))
+                        If InStr(1, strTemplate, "[HOURLY WIND PLAIN]") Then strTemplate = Replace(strTemplate, "[HOURLY WIND PLAIN]", GetTagWind("Hourly", CStr(lngNext2 + lngCountStart - 1), False, False, False))
+                        If InStr(1, strTemplate, "[HOURLY WIND NO DIRECTION]") Then strTemplate = Replace(strTemplate, "[HOURLY WIND NO DIRECTION]", GetTagWind("Hourly", CStr(lngNext2 + lngCountStart - 1), True, False, True))
+                        If InStr(1, strTemplate, "[HOURLY WIND NO GUST]") Then strTemplate = Replace(strTemplate, "[HOURLY WIND NO GUST]", GetTagWind("Hourly", CStr(lngNext2 + lngCountStart - 1), True, True, False))
                         If InStr(1, strTemplate, "[HOURLY WIND DIRECTION]") Then strTemplate = Replace(strTemplate, "[HOURLY WIND DIRECTION]", GetTagAny("Hourly", "WindDirection" & CStr(lngNext2 + lngCountStart - 1)))
                         If InStr(1, strTemplate, "[&nbsp;CALM]") Then strTemplate = Replace(strTemplate, "&nbsp;CALM", "")
                         ' A template whose text no tag changed adds nothing to the output.
@@ -237,13 +237,13 @@ Partial Module modMisc
                         alertList = ParseWeatherCommon("No severe alerts have been issued for [LOCATION].")
 
                     Case Else
-                        Dim t As String
+                        Dim alertTemplate As String
                         Dim root As String
                         root = AppPath() & "\Skins\Forecasts\" & GetForecastsSkin()
-                        t = ReadFile(root & "\AlertText.wtp")
+                        alertTemplate = ReadFile(root & "\AlertText.wtp")
                         ' Common tags are filled once, and the result is reused as the template
                         ' for every alert page.
-                        t = ParseWeatherCommon(t)
+                        alertTemplate = ParseWeatherCommon(alertTemplate)
                         ' Blurbs are separated by "|||". The Nth blurb links to AlertN.html,
                         ' numbered from 1, which is the sequence KillLocalAlertFiles walks.
                         alerts = Split(GetSetting("Current", "AlertBlurb"), "|||")
@@ -253,10 +253,9 @@ Partial Module modMisc
                             If Len(alertList) Then alertList = alertList & "<BR><BR>"
                             alertList = alertList & "<A HREF=""Alert" & CStr(i + 1) & ".html"">" & alerts(i) & "</A>"
                             Dim fileName As String = root & "\" & cityCode & "\Alert" & CStr(i + 1) & ".html"
-                            Dim contents As String = t
                             ' Each page is the alert template with [ALERT TEXT] replaced by the
                             ' matching AlertN.txt from the city folder.
-                            SaveFile(fileName, Replace(contents, "[ALERT TEXT]", ReadFile(root & "\" & cityCode & "\Alert" & CStr(i + 1) & ".txt")))
+                            SaveFile(fileName, Replace(alertTemplate, "[ALERT TEXT]", ReadFile(root & "\" & cityCode & "\Alert" & CStr(i + 1) & ".txt")))
                             i = i + 1
                         Loop
                 End Select

@@ -9,12 +9,10 @@ Partial Module modMisc
         Dim i As Integer = 1
         Dim objXML As Xml.XmlDocument, objPNode, objCNode, objCNode2, objC2Node As Xml.XmlNode, objNodeList As Xml.XmlNodeList
         Dim curData As String = PassedData, textToSave As String, tempMode As String
-        Dim windMode, miscMode, barMode As String, tempDate As Date
+        Dim windMode As String, tempDate As Date
 
         tempMode = GetSetting("Conversion", "Temp")
         windMode = GetSetting("Conversion", "Wind")
-        miscMode = GetSetting("Conversion", "Vis")
-        barMode = GetSetting("Conversion", "Bar")
         objXML = New Xml.XmlDocument
 
         ' With On Error Resume Next, errors do not end the sub. The flag therefore stays True only
@@ -166,8 +164,6 @@ Partial Module modMisc
                                                 SaveSetting("Hourly", "WindGust" & j & "C", textToSave)
                                             End If
                                         Case "t"
-                                            x = InStr(y, curData, "<t>", CompareMethod.Text)
-                                            y = InStr(x, curData, "</", CompareMethod.Text)
                                             SaveSetting("Hourly", "WindDirection" & j, objC2Node.InnerText)
                                     End Select
                                 Next
@@ -188,8 +184,8 @@ Partial Module modMisc
             Next
         Next
         
-        ' Val of a zero counter gives "0" when no hour elements were found.
-        SaveSetting("Hourly", "Count", CStr(Val(j)))
+        ' A zero counter gives "0" when no hour elements were found.
+        SaveSetting("Hourly", "Count", CStr(j))
         hourlyFailed = False
     End Sub
     
@@ -201,12 +197,10 @@ Partial Module modMisc
         Dim objXML As Xml.XmlDocument, objPNode, objCNode, objCNode2, objC2Node, objC3Node As Xml.XmlNode, objNodeList As Xml.XmlNodeList
         Dim y As Short
         Dim textToSave, curData As String
-        Dim tempMode, windMode, miscMode, textToEdit As String
+        Dim tempMode, windMode As String
         curData = passedData
         tempMode = GetSetting("Conversion", "Temp")
         windMode = GetSetting("Conversion", "Wind")
-        miscMode = GetSetting("Conversion", "Vis")
-        textToEdit = GetSetting("Conversion", "Bar")
         ' The moon icon is read once, so every day in the forecast receives this same current
         ' phase.
         moonIcon = GetTagAny("Current", "MoonIcon")
@@ -321,7 +315,7 @@ Partial Module modMisc
             Next
         Next
         ' The count is the number of day elements. It is "0" when there are none.
-        SaveSetting("Daily", "Count", CStr(Val(i)))
+        SaveSetting("Daily", "Count", CStr(i))
         dailyFailed = False
     End Sub
     

@@ -351,9 +351,6 @@ Partial Module modMisc
     Public Function GetTagTemp(ByVal Section As String, ByVal Tag As String, ByVal AddUnit As Boolean, Optional ByVal SepType As String = "") As String
         Dim unit As String
 
-        Dim True_Renamed As Boolean
-        True_Renamed = True
-
         On Error Resume Next
         GetTagTemp = modRegistry.GetSetting(Section, Tag)
 
@@ -365,7 +362,7 @@ Partial Module modMisc
                     unit = GetUnitTemp()
                     If unit = "C" Then GetTagTemp = modRegistry.GetSetting(Section, Tag & "C")
                     If AddUnit = False Then
-                    ElseIf AddUnit = True_Renamed Then
+                    ElseIf AddUnit = True Then
                         ' With AddUnit set, the function returns from inside this Select and never
                         ' reaches the line after End If.
                         Select Case unit

@@ -271,8 +271,8 @@ ErrHandler:     ' Error-handling routine.
 
     Public Function ConvertDateToRegionalDate(ByVal usDate As String) As String
 
-        Dim m, d, Y, reg, theSep As String
-        Dim usDateArray(), regDateArray() As String
+        Dim Y, theSep As String
+        Dim usDateArray() As String
         Dim i As Integer
         Dim tmpStr, Sep As String
         Dim tmpArray() As String

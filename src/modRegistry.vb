@@ -14,22 +14,14 @@ Module modRegistry
     ''' A missing value returns the "" default, which callers treat as unset.
     ''' </summary>
     Public Function GetSetting(ByVal Location As String, ByVal KeyName As String) As String
-        Dim tmpValue As String
-
-        tmpValue = CStr(Microsoft.Win32.Registry.GetValue("HKEY_CURRENT_USER\Software\Weather Watcher\" & Location, KeyName, ""))
-
-        GetSetting = tmpValue
+        Return CStr(Microsoft.Win32.Registry.GetValue("HKEY_CURRENT_USER\Software\Weather Watcher\" & Location, KeyName, ""))
     End Function
 
     ''' <summary>
     ''' Location must be a full key path that starts with a root hive name.
     ''' </summary>
     Public Function GetSettingAny(ByVal Location As String, ByVal KeyName As String) As String
-        Dim tmpValue As String
-
-        tmpValue = CStr(Microsoft.Win32.Registry.GetValue(Location, KeyName, ""))
-
-        GetSettingAny = tmpValue
+        Return CStr(Microsoft.Win32.Registry.GetValue(Location, KeyName, ""))
     End Function
 
     Public Sub SaveSettingAny(ByVal Location As String, ByVal KeyName As String, ByVal KeyValue As String)
