@@ -81,8 +81,7 @@ Public Class frmCitySearch
     End Sub
 
     Private Sub CitySearchList_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles CitySearchList.KeyDown
-        ' 13 is the Enter key.
-        If e.KeyValue = 13 And MenuOk.Enabled Then
+        If e.KeyCode = Keys.Enter And MenuOk.Enabled Then
             SelectCity()
         End If
     End Sub

@@ -255,11 +255,11 @@ Public Class frmMain
     Private Sub frmMain_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles MyBase.KeyDown
         Dim selectNewTab As Short
 
-        Select Case (e.KeyValue.ToString)
-            Case 37, 39
-                ' 37 and 39 are the left and right arrow keys. A repeat of the same key within the
-                ' same clock second is ignored, so a held key doesn't race through the tabs. The key
-                ' is handled here, so the tab strip doesn't move once more on the same press.
+        Select Case e.KeyCode
+            Case Keys.Left, Keys.Right
+                ' A repeat of the same arrow key within the same clock second is ignored, so a held
+                ' key doesn't race through the tabs. The key is handled here, so the tab strip
+                ' doesn't move once more on the same press.
                 e.Handled = True
                 If (lastKeyDown = e.KeyValue) AndAlso DateDiff(DateInterval.Second, lastKeyTime, Date.Now) = 0 Then Exit Sub
                 lastKeyDown = e.KeyValue : lastKeyTime = Date.Now
@@ -267,15 +267,14 @@ Public Class frmMain
                 Exit Sub
         End Select
 
-        Select Case (e.KeyValue.ToString)
-            Case 37
+        Select Case e.KeyCode
+            Case Keys.Left
                 selectNewTab = Tabs.SelectedIndex - 1
-                ' The index wraps around the six tabs, 0 to 5. This must match the tab count in
-                ' the designer.
-                If selectNewTab < 0 Then selectNewTab = 5
-            Case 39
+                ' The index wraps around the tabs.
+                If selectNewTab < 0 Then selectNewTab = Tabs.TabCount - 1
+            Case Keys.Right
                 selectNewTab = Tabs.SelectedIndex + 1
-                If selectNewTab > 5 Then selectNewTab = 0
+                If selectNewTab > Tabs.TabCount - 1 Then selectNewTab = 0
         End Select
         Tabs.SelectedIndex = selectNewTab
 
