@@ -8,8 +8,8 @@ Imports System.IO
 Partial Module modMisc
 
     Public Function DownloadData(ByVal url As String) As String
-        Dim secondsSinceLastCheck As Integer
-        Dim lastMonth As Integer
+        Dim todayKBs As Integer
+        Dim thisMonthKBs As Integer
         Dim lastCheckDate As Date
         Dim response As System.Net.HttpWebResponse
         Dim stream As IO.Stream
@@ -23,8 +23,8 @@ Partial Module modMisc
         myWebrequest.Timeout = 60000
 
         ' Holds the KB total downloaded so far today.
-        secondsSinceLastCheck = Val(GetSetting("Data", "Today"))
-        lastMonth = Val(GetSetting("Data", "ThisMonth"))
+        todayKBs = Val(GetSetting("Data", "Today"))
+        thisMonthKBs = Val(GetSetting("Data", "ThisMonth"))
         Try
             lastCheckDate = CDate(GetSetting("Data", "TodayDate"))
         Catch ex As Exception
@@ -54,11 +54,11 @@ Partial Module modMisc
                         ' other value starts a new total, including a negative one after a clock
                         ' change.
                         Case 0
-                            secondsSinceLastCheck = secondsSinceLastCheck + theKBs
+                            todayKBs = todayKBs + theKBs
                         Case Else
-                            secondsSinceLastCheck = theKBs
+                            todayKBs = theKBs
                     End Select
-                    SaveSetting("Data", "Today", CStr(secondsSinceLastCheck))
+                    SaveSetting("Data", "Today", CStr(todayKBs))
                     SaveSetting("Data", "TodayDate", CStr(Date.Today))
 
                     ' This counts calendar months, so Jan 31 to Feb 1 is 1. After exactly one
@@ -66,17 +66,17 @@ Partial Module modMisc
                     ' a clock moved backwards, LastMonth is 0.
                     Select Case DateDiff(DateInterval.Month, lastCheckDate, Date.Today)
                         Case 0
-                            lastMonth = lastMonth + theKBs
+                            thisMonthKBs = thisMonthKBs + theKBs
                         Case Else
                             If DateDiff(DateInterval.Month, lastCheckDate, Date.Today) = 1 Then
-                                SaveSetting("Data", "LastMonth", CStr(lastMonth))
+                                SaveSetting("Data", "LastMonth", CStr(thisMonthKBs))
                             Else
                                 SaveSetting("Data", "LastMonth", "0")
                             End If
-                            lastMonth = theKBs
+                            thisMonthKBs = theKBs
                     End Select
 
-                    SaveSetting("Data", "ThisMonth", CStr(lastMonth))
+                    SaveSetting("Data", "ThisMonth", CStr(thisMonthKBs))
                     DownloadData = responseLine
                 Else
                     ' Failures come back as these texts instead of exceptions, so callers must
@@ -99,17 +99,17 @@ Partial Module modMisc
 
     Public Sub ProcessAlert(ByVal severeID As String)
         Dim I1, I2 As Long
-        Dim ProcessAlerts(), Blurb(), Filterkeyword(), filterData() As String
+        Dim alertIDs(), Blurb(), filterKeywords(), alertTexts() As String
         Dim I, N As Integer
         Dim useFilter As Boolean
-        Dim dummyCity As String
+        Dim cityCode As String
         Dim skin As String
         Dim alerts As String
         Dim skipWord As Boolean
         Dim savedKeyWord As String
         Dim showFilteredAlerts As Boolean
 
-        dummyCity = GetSetting("ActiveCity", "Code")
+        cityCode = GetSetting("ActiveCity", "Code")
         skin = GetForecastsSkin()
 
 
@@ -117,9 +117,9 @@ Partial Module modMisc
         On Error Resume Next
         Blurb = Nothing
         alerts = ""
-        ProcessAlerts = Nothing
-        Filterkeyword = Nothing
-        filterData = Nothing
+        alertIDs = Nothing
+        filterKeywords = Nothing
+        alertTexts = Nothing
 
         ' Alerts containing these words are not shown
         Dim ignoreKeyword() As String = Split("Alert has expired|The latest snowfall reports from the national weather service", "|")
@@ -133,10 +133,10 @@ Partial Module modMisc
             showFilteredAlerts = False
         End If
 
-        ProcessAlerts = Split(severeID, "|")
-        N = UBound(ProcessAlerts) + 1
+        alertIDs = Split(severeID, "|")
+        N = UBound(alertIDs) + 1
         ReDim Blurb(N)
-        ReDim filterData(N)
+        ReDim alertTexts(N)
 
         ' An empty list or a download's failure text holds no alert ids to fetch.
         Select Case severeID
@@ -154,23 +154,23 @@ Partial Module modMisc
             useFilter = True
             ' Keywords are stored separated by "|||||". Uppercasing does not change matching,
             ' because the comparisons below use CompareMethod.Text.
-            Filterkeyword = Split(UCase(savedKeyWord), "|||||")
+            filterKeywords = Split(UCase(savedKeyWord), "|||||")
         End If
 
-        For I = 0 To UBound(ProcessAlerts)
+        For I = 0 To UBound(alertIDs)
 
-            filterData(I) = DownloadData("http://desktopfw.weather.com/weather/alerts?alertId=" & ProcessAlerts(I))
-            I1 = InStr(1, filterData(I), "<![CDATA[", CompareMethod.Binary)
+            alertTexts(I) = DownloadData("http://desktopfw.weather.com/weather/alerts?alertId=" & alertIDs(I))
+            I1 = InStr(1, alertTexts(I), "<![CDATA[", CompareMethod.Binary)
             ' A reply without the text, such as a download's failure text, shows no alert.
             If I1 = 0 Then Continue For
-            I2 = InStr(CInt(I1), filterData(I), "]", CompareMethod.Text)
-            filterData(I) = Mid(filterData(I), I1 + 9, I2 - I1 - 9)
+            I2 = InStr(CInt(I1), alertTexts(I), "]", CompareMethod.Text)
+            alertTexts(I) = Mid(alertTexts(I), I1 + 9, I2 - I1 - 9)
 
             skipWord = False
             ' N is reused here; its earlier value only sized the arrays. Ignore matches are
             ' case-insensitive and drop the alert before any keyword filter applies.
             For N = 0 To UBound(ignoreKeyword)
-                If InStr(1, filterData(I), ignoreKeyword(N), CompareMethod.Text) > 0 Then
+                If InStr(1, alertTexts(I), ignoreKeyword(N), CompareMethod.Text) > 0 Then
                     skipWord = True
                     Exit For
                 End If
@@ -178,7 +178,7 @@ Partial Module modMisc
 
             If skipWord = False Then
 
-                severeID = VB.Replace(severeID, ProcessAlerts(I), "")
+                severeID = VB.Replace(severeID, alertIDs(I), "")
             End If
 
 
@@ -187,12 +187,12 @@ Partial Module modMisc
                 skipWord = False
 
                 If useFilter = True Then
-                    For N = 0 To UBound(Filterkeyword)
+                    For N = 0 To UBound(filterKeywords)
 
                         ' Otherwise the keywords block alerts: any one keyword found hides the
                         ' alert.
                         If showFilteredAlerts = False Then
-                            If InStr(1, filterData(I), Filterkeyword(N), CompareMethod.Text) > 0 Then
+                            If InStr(1, alertTexts(I), filterKeywords(N), CompareMethod.Text) > 0 Then
                                 'If found filtered word, skip setting flag to indicate this alert is filtered
                                 skipWord = True
                                 Exit For
@@ -201,7 +201,7 @@ Partial Module modMisc
                         ElseIf showFilteredAlerts = True Then
                             ' With ShowFilteredWords set to "True" the keywords are required: an
                             ' alert is hidden unless it contains every keyword.
-                            If InStr(1, filterData(I), Filterkeyword(N), CompareMethod.Text) = 0 Then
+                            If InStr(1, alertTexts(I), filterKeywords(N), CompareMethod.Text) = 0 Then
                                 'not found
                                 'If not found filtered word, set flag to indicate that this alert is filtered and hide it
                                 skipWord = True
@@ -215,14 +215,14 @@ Partial Module modMisc
                 If skipWord = False Then 'if skipword is true, this alert is filtered and will be hidden
 
                     ' Extract just the warning title (alert name) from the text - this is generally enough to reflect the seriousness of the alert.
-                    I1 = InStr(1, filterData(I), "<BR/><BR/>", CompareMethod.Text)
+                    I1 = InStr(1, alertTexts(I), "<BR/><BR/>", CompareMethod.Text)
                     ' The marker is 10 characters long. With markers at 5 and 40, Mid starts at 15
                     ' and takes 25 characters, exactly the text between them.
-                    I2 = InStr(CInt(I1 + 1), filterData(I), "<BR/><BR/>", CompareMethod.Text)
+                    I2 = InStr(CInt(I1 + 1), alertTexts(I), "<BR/><BR/>", CompareMethod.Text)
                     If I1 > 0 And I2 > 0 Then
                         ' The title is lowercased here, and its first letter is raised again
                         ' further down.
-                        savedKeyWord = Mid(LCase(filterData(I)), I1 + 10, I2 - I1 - 10)
+                        savedKeyWord = Mid(LCase(alertTexts(I)), I1 + 10, I2 - I1 - 10)
                         If Mid(savedKeyWord, 1, 3) = "..." Then
                             savedKeyWord = Mid(savedKeyWord, 4)
                         End If
@@ -265,16 +265,16 @@ Partial Module modMisc
             SaveSetting("Current", "AlertBlurb", alerts)
             ' The count covers every ID received, including alerts ignored or filtered out above.
             ' File N holds the Nth shown alert, the one the Nth blurb links to.
-            SaveSetting("Current", "AlertCount", CStr(UBound(ProcessAlerts) + 1))
+            SaveSetting("Current", "AlertCount", CStr(UBound(alertIDs) + 1))
             N = 0
-            For I = 0 To UBound(ProcessAlerts)
+            For I = 0 To UBound(alertIDs)
                 If Blurb(I) Is Nothing Then Continue For
                 N = N + 1
                 ' The complete "<BR/><BR/>" markers are first swapped to a placeholder, so
                 ' removing the stray "<BR/><BR/" fragments cannot eat them, and then restored. The
                 ' last step adds a space after every "...". The placeholder text must never occur
                 ' in alert text.
-                SaveFile(AppPath() & "\Skins\Forecasts\" & skin & "\" & dummyCity & "\" & "Alert" & CStr(N) & ".txt", VB.Replace(VB.Replace(VB.Replace(VB.Replace(filterData(I), "<BR/><BR/>", "*#&@^!%@"), "<BR/><BR/", ""), "*#&@^!%@", "<BR/><BR/>"), "...", "... "))
+                SaveFile(AppPath() & "\Skins\Forecasts\" & skin & "\" & cityCode & "\" & "Alert" & CStr(N) & ".txt", VB.Replace(VB.Replace(VB.Replace(VB.Replace(alertTexts(I), "<BR/><BR/>", "*#&@^!%@"), "<BR/><BR/", ""), "*#&@^!%@", "<BR/><BR/>"), "...", "... "))
             Next I
             SaveSetting("Current", "AlertsAvailable", "True")
 
@@ -285,9 +285,9 @@ Partial Module modMisc
         End If
 
         Blurb = Nothing
-        filterData = Nothing
-        ProcessAlerts = Nothing
-        Filterkeyword = Nothing
+        alertTexts = Nothing
+        alertIDs = Nothing
+        filterKeywords = Nothing
 
     End Sub
 
@@ -363,27 +363,27 @@ Partial Module modMisc
 
         Dim iconName As String
         Dim ext As String
-        Dim fileInfo1 As System.IO.FileInfo
-        Dim skin As String
+        Dim iconFile As System.IO.FileInfo
+        Dim iconSet As String
         Dim iconDir As String
         Dim dummyLine As String
 
         dummyLine = textToParse
 
-        skin = GetForecastsIcons()
+        iconSet = GetForecastsIcons()
 
-        iconDir = AppPath() + "/Skins/Icons/" & skin
+        iconDir = AppPath() + "/Skins/Icons/" & iconSet
 
         Dim info As New System.IO.DirectoryInfo(iconDir)
-        Dim fileInfo() As System.IO.FileInfo = info.GetFiles("*.*")
+        Dim iconFiles() As System.IO.FileInfo = info.GetFiles("*.*")
 
         iconName = ""
         ext = ""
         ' The extension comes from whichever file GetFiles lists first and includes the dot
         ' (".png" from "01.png"). All icons in a set are expected to share it, and an empty folder
         ' leaves ext empty.
-        For Each fileInfo1 In fileInfo
-            iconName = fileInfo1.Name.ToString
+        For Each iconFile In iconFiles
+            iconName = iconFile.Name
             ext = Mid(iconName, InStrRev(iconName, "."))
             Exit For
         Next
@@ -444,7 +444,7 @@ Partial Module modMisc
         End If
 
         If InStr(1, dummyLine, "[ICON]") <> 0 Then
-            dummyLine = Replace(dummyLine, "[ICON]", GetTagIcon("Current", "Icon", skin, ext))
+            dummyLine = Replace(dummyLine, "[ICON]", GetTagIcon("Current", "Icon", iconSet, ext))
         End If
 
         If InStr(1, dummyLine, "[MOON]") <> 0 Then
@@ -452,7 +452,7 @@ Partial Module modMisc
         End If
 
         If InStr(1, dummyLine, "[MOON ICON]") <> 0 Then
-            dummyLine = Replace(dummyLine, "[MOON ICON]", GetTagIcon("Current", "MoonIcon", skin, ext))
+            dummyLine = Replace(dummyLine, "[MOON ICON]", GetTagIcon("Current", "MoonIcon", iconSet, ext))
         End If
 
         If InStr(1, dummyLine, "[SUNRISE]") <> 0 Then
