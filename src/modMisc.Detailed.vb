@@ -10,15 +10,15 @@ Partial Module modMisc
         Dim pos2 As Long
         Dim pos3 As Long
         Dim templatedata As String
-        Dim temppos As Integer
-        Dim tempPos1 As Long
-        Dim tempBoolean As Boolean
-        Dim tempLine As String
+        Dim templateIndex As Integer
+        Dim tagPos As Long
+        Dim lastPass As Boolean
+        Dim template As String
         Dim detailedData As String
         Dim loops As Integer
         Dim startLoops As Integer
-        Dim tempString As String
-        Dim tempArray() As String
+        Dim loopTag As String
+        Dim templates() As String
 
         templatedata = TextToParse
 
@@ -29,8 +29,8 @@ Partial Module modMisc
             ' DoEvents keeps the window responsive while the template is rewritten.
             DoEvents()
 
-            temppos = 0
-            tempBoolean = True
+            templateIndex = 0
+            lastPass = True
 
             startLoops = 1
             detailedData = ""
@@ -39,21 +39,21 @@ Partial Module modMisc
             If pos1 > 0 Then
                 pos2 = VB.InStr(pos1, templatedata, "]", CompareMethod.Text)
                 If pos2 > 0 Then
-                    tempString = VB.Mid(templatedata, pos1, pos2 - pos1 + 1)
-                    tempPos1 = VB.InStr(1, tempString, "COUNT=", CompareMethod.Binary)
-                    If tempPos1 > 0 Then
+                    loopTag = VB.Mid(templatedata, pos1, pos2 - pos1 + 1)
+                    tagPos = VB.InStr(1, loopTag, "COUNT=", CompareMethod.Binary)
+                    If tagPos > 0 Then
                         ' If the character after the first digit is not "]", the value has two
                         ' digits. "COUNT=12]" gives 12, "COUNT=5]" gives 5, and "COUNT=*" uses
                         ' the stored day-part count. At most two digits are read.
-                        Select Case VB.Mid(tempString, tempPos1 + 7, 1) <> "]" And VB.Mid(tempString, tempPos1 + 6, 1) <> "*"
+                        Select Case VB.Mid(loopTag, tagPos + 7, 1) <> "]" And VB.Mid(loopTag, tagPos + 6, 1) <> "*"
                             Case True
-                                loops = CInt(VB.Mid(tempString, tempPos1 + 6, 2))
+                                loops = CInt(VB.Mid(loopTag, tagPos + 6, 2))
                             Case Else
-                                Select Case VB.Mid(tempString, tempPos1 + 6, 1)
+                                Select Case VB.Mid(loopTag, tagPos + 6, 1)
                                     Case "*"
                                         loops = CInt(GetSetting("Detailed", "Count"))
                                     Case Else
-                                        loops = CInt(VB.Mid(tempString, tempPos1 + 6, 1))
+                                        loops = CInt(VB.Mid(loopTag, tagPos + 6, 1))
                                 End Select
                         End Select
                     Else
@@ -61,13 +61,13 @@ Partial Module modMisc
                         loops = CInt(GetSetting("Detailed", "Count"))
                     End If
                     ' START is the first slot to output and defaults to 1.
-                    tempPos1 = VB.InStr(1, tempString, "START=", CompareMethod.Binary)
-                    If tempPos1 > 0 Then
-                        Select Case VB.Mid(tempString, tempPos1 + 7, 1) <> "]"
+                    tagPos = VB.InStr(1, loopTag, "START=", CompareMethod.Binary)
+                    If tagPos > 0 Then
+                        Select Case VB.Mid(loopTag, tagPos + 7, 1) <> "]"
                             Case True
-                                startLoops = CInt(VB.Mid(tempString, tempPos1 + 6, 2))
+                                startLoops = CInt(VB.Mid(loopTag, tagPos + 6, 2))
                             Case Else
-                                startLoops = CInt(VB.Mid(tempString, tempPos1 + 6, 1))
+                                startLoops = CInt(VB.Mid(loopTag, tagPos + 6, 1))
                         End Select
                     End If
                     pos3 = pos2
@@ -78,44 +78,44 @@ Partial Module modMisc
                     ' [/TEMPLATE] is swapped for a marker before splitting, so each template piece
                     ' becomes one array element. [TEMPLATE], line breaks and tabs are removed.
                     ' When the text ends with [/TEMPLATE], the last element is the empty tail.
-                    tempArray = Split(Trim(Replace(Replace(Replace(Replace(Mid(templatedata, pos3 + 1, pos2 - pos3 - 1), "[TEMPLATE]", ""), "[/TEMPLATE]", "!@#$%^&*"), vbCrLf, ""), vbTab, "")), "!@#$%^&*")
+                    templates = Split(Trim(Replace(Replace(Replace(Replace(Mid(templatedata, pos3 + 1, pos2 - pos3 - 1), "[TEMPLATE]", ""), "[/TEMPLATE]", "!@#$%^&*"), vbCrLf, ""), vbTab, "")), "!@#$%^&*")
 
                     'Start outputting a group of detailed tags
                     For pos3 = 1 To loops
-                        tempLine = tempArray(temppos)
+                        template = templates(templateIndex)
 
                         If InStr(1, templatedata, "[DETAILED DATE]", CompareMethod.Binary) <> 0 Then
                             ' The slot number is pos3 + START - 1, so START=3 with COUNT=2 reads
                             ' slots 3 and 4.
-                            tempLine = Replace(tempLine, "[DETAILED DATE]", GetTagAny("Detailed", "Date" & CStr(pos3 + startLoops - 1)))
+                            template = Replace(template, "[DETAILED DATE]", GetTagAny("Detailed", "Date" & CStr(pos3 + startLoops - 1)))
                         End If
                         If InStr(1, templatedata, "[DETAILED DAY]", CompareMethod.Binary) <> 0 Then
-                            tempLine = Replace(tempLine, "[DETAILED DAY]", GetTagAny("Detailed", "Day" & CStr(pos3 + startLoops - 1)))
+                            template = Replace(template, "[DETAILED DAY]", GetTagAny("Detailed", "Day" & CStr(pos3 + startLoops - 1)))
                         End If
                         If InStr(1, templatedata, "[DETAILED DAY ABBREV]", CompareMethod.Binary) <> 0 Then
-                            tempLine = Replace(tempLine, "[DETAILED DAY ABBREV]", AbbreviateDay(GetTagAny("Detailed", "Day" & CStr(pos3 + startLoops - 1))))
+                            template = Replace(template, "[DETAILED DAY ABBREV]", AbbreviateDay(GetTagAny("Detailed", "Day" & CStr(pos3 + startLoops - 1))))
                         End If
                         If InStr(1, templatedata, "[DETAILED FORECAST]", CompareMethod.Binary) <> 0 Then
-                            tempLine = Replace(tempLine, "[DETAILED FORECAST]", GetTagAny("Detailed", "DescC" & CStr(pos3 + startLoops - 1)))
+                            template = Replace(template, "[DETAILED FORECAST]", GetTagAny("Detailed", "DescC" & CStr(pos3 + startLoops - 1)))
                         End If
 
                         'this condition used to strip line breaks
-                        If tempLine <> tempArray(temppos) Then
+                        If template <> templates(templateIndex) Then
                             ' A piece is kept only when at least one tag was substituted. Pieces
                             ' without detailed tags are dropped.
-                            detailedData = detailedData & tempLine
+                            detailedData = detailedData & template
                         End If
 
                         'this condition is used to loop through the lines of the template one 
                         'at a time until the number of loops for day descriptions are met
-                        If UBound(tempArray) > 0 Then
-                            temppos = temppos + 1
+                        If UBound(templates) > 0 Then
+                            templateIndex = templateIndex + 1
                             ' The index wraps before the last element, which is the tail after the
                             ' final [/TEMPLATE]. The pieces therefore repeat in order: with two
                             ' pieces, the slots alternate between piece 0 and piece 1. With no
                             ' [/TEMPLATE] at all, the single element is reused for every slot.
-                            If temppos > UBound(tempArray) - 1 Then
-                                temppos = 0
+                            If templateIndex > UBound(templates) - 1 Then
+                                templateIndex = 0
                             End If
                         End If
                     Next pos3
@@ -125,17 +125,17 @@ Partial Module modMisc
                     templatedata = Mid(templatedata, 1, pos1 - 1) & detailedData & Mid(templatedata, pos2 + 16)
                     ' Setting this to False makes another pass search for the next loop block. The
                     ' Do loop ends when no "[DETAILED LOOP " remains, or at one with no closing tag.
-                    tempBoolean = False
+                    lastPass = False
                 End If
             End If
-        Loop Until tempBoolean
+        Loop Until lastPass
 
         'Use The degree symbol HTML output instead of the ASCII code.
         templatedata = Replace(templatedata, "°", "&deg;")
         ParseWeatherDetailed = templatedata
 
         'clean up memory
-        tempArray = Nothing
+        templates = Nothing
 
     End Function
 
@@ -151,9 +151,9 @@ Partial Module modMisc
         Dim node2 As XmlNode
         Dim node3 As XmlNode
         Dim node4 As XmlNode
-        Dim descTemp As String
-        Dim dateTemp As String
-        Dim dayTemp As String
+        Dim dayName As String
+        Dim forecastText As String
+        Dim dayDate As String
         Dim xmlString As String
 
         xmlString = PassedData
@@ -184,32 +184,32 @@ Partial Module modMisc
                 'node2 is over all the day nodes
                 If node2.Name = "day" Then
                     i = i + 1
-                    descTemp = node2.Attributes("t").InnerText
-                    dayTemp = node2.Attributes("dt").InnerText
+                    dayName = node2.Attributes("t").InnerText
+                    dayDate = node2.Attributes("dt").InnerText
                     For Each node3 In node2.ChildNodes
                         If node3.Name = "part" Then
                             If node3.Attributes("p").InnerText = "n" Then
-                                descTemp = descTemp & " Night"
+                                dayName = dayName & " Night"
                             End If
                             ' Day and Date are written once per part under the current slot. A
                             ' night part gets the day text with " Night" appended and the same
                             ' date.
-                            SaveSetting("Detailed", "Day" & CStr(i), descTemp)
-                            SaveSetting("Detailed", "Date" & CStr(i), dayTemp)
+                            SaveSetting("Detailed", "Day" & CStr(i), dayName)
+                            SaveSetting("Detailed", "Date" & CStr(i), dayDate)
                             'node3 is day part information
                             For Each node4 In node3.ChildNodes
                                 If node4.Name = "t" Then
                                     'this is the forecast specific to a day part
-                                    dateTemp = node4.InnerText
-                                    SaveSetting("Detailed", "Desc" & CStr(i), dateTemp)
+                                    forecastText = node4.InnerText
+                                    SaveSetting("Detailed", "Desc" & CStr(i), forecastText)
                                     Select Case True
                                         Case isMetric = False
                                             ' DescC always holds the text the template shows,
                                             ' while Desc keeps the original wording.
-                                            SaveSetting("Detailed", "DescC" & CStr(i), dateTemp)
+                                            SaveSetting("Detailed", "DescC" & CStr(i), forecastText)
                                         Case isMetric = True
                                             'lets convert the temperature and wind on the fly, then save it
-                                            SaveSetting("Detailed", "DescC" & CStr(i), ConvertDetailed(dateTemp))
+                                            SaveSetting("Detailed", "DescC" & CStr(i), ConvertDetailed(forecastText))
                                     End Select
                                 End If
                             Next
@@ -625,8 +625,8 @@ Partial Module modMisc
     End Function
 
     Public Function ConvertWind(ByVal wind As String, ByVal unit As String) As String
-        Dim tempSingle As Double
-        Dim stringSingle As String
+        Dim speed As Double
+        Dim speedText As String
 
         On Error Resume Next
 
@@ -639,16 +639,16 @@ Partial Module modMisc
         Select Case unit
             Case "km/h"
                 'Convert to kph
-                tempSingle = CDbl(wind) * 1.60934708788644
-                stringSingle = Format(tempSingle, "###,###")
+                speed = CDbl(wind) * 1.60934708788644
+                speedText = Format(speed, "###,###")
             Case "m/s"
                 'Convert to mps
-                tempSingle = CDbl(wind) * 1.60934708788644 * 0.2777777777777778
-                stringSingle = RemovePeriods(Format(tempSingle, "###,###.#"))
+                speed = CDbl(wind) * 1.60934708788644 * 0.2777777777777778
+                speedText = RemovePeriods(Format(speed, "###,###.#"))
             Case "kts"
                 'convert to knots
-                tempSingle = CDbl(wind) / 1.15
-                stringSingle = RemovePeriods(Format(tempSingle, "###,###.#"))
+                speed = CDbl(wind) / 1.15
+                speedText = RemovePeriods(Format(speed, "###,###.#"))
 
             Case "bft"
                 'convert to beaufort
@@ -669,45 +669,45 @@ Partial Module modMisc
                 '11 (Violent Storm) 63.2 - 75.0 mph 103-120 kph 28.5 - 32.6 mps 34.5 - 40.3 kt 
                 '12 (Hurricane)  over 75.0 mph over 120 kph over 32.6 mps over 40.3 kt 
 
-                tempSingle = CDbl(wind) * 1.60934708788644 * 0.2777777777777778
+                speed = CDbl(wind) * 1.60934708788644 * 0.2777777777777778
                 ' The value is rounded to one decimal before classifying, to match the m/s column
                 ' of the table. Example: 20 mph gives 8.94 m/s, rounded to 8.9, which is force 5.
-                tempSingle = CDbl(RemovePeriods(Format(tempSingle, "###,###.#")))
+                speed = CDbl(RemovePeriods(Format(speed, "###,###.#")))
 
-                Select Case tempSingle
+                Select Case speed
                     Case Is < 0.3
-                        stringSingle = "0"
+                        speedText = "0"
                     Case Is < 1.6
-                        stringSingle = "1"
+                        speedText = "1"
                     Case Is < 3.4
-                        stringSingle = "2"
+                        speedText = "2"
                     Case Is < 5.5
-                        stringSingle = "3"
+                        speedText = "3"
                     Case Is < 8
-                        stringSingle = "4"
+                        speedText = "4"
                     Case Is < 10.8
-                        stringSingle = "5"
+                        speedText = "5"
                     Case Is < 13.9
-                        stringSingle = "6"
+                        speedText = "6"
                     Case Is < 17.2
-                        stringSingle = "7"
+                        speedText = "7"
                     Case Is < 20.8
-                        stringSingle = "8"
+                        speedText = "8"
                     Case Is < 24.5
-                        stringSingle = "9"
+                        speedText = "9"
                     Case Is < 28.5
-                        stringSingle = "10"
+                        speedText = "10"
                     ' Because values are rounded to one decimal, below 32.7 means 32.6 or less,
                     ' the table's upper limit for force 11.
                     Case Is < 32.7
-                        stringSingle = "11"
+                        speedText = "11"
                     Case Else ' > 32.6
-                        stringSingle = "12"
+                        speedText = "12"
                 End Select
             Case Else
-                stringSingle = ""
+                speedText = ""
         End Select
-        ConvertWind = stringSingle
+        ConvertWind = speedText
 
     End Function
 
