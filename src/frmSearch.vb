@@ -22,8 +22,8 @@ Public Class frmSearch
         ButtonSearch.Enabled = False
         SearchBox.Enabled = False
 
-        Dim BMap, CharIndex As Long, CityText, Cityname As String
-        Cityname = ""
+        Dim startPos, endPos As Long, CityText, cityCodes As String
+        cityCodes = ""
 
         ' iff cityArray was set before, clear it
         cityArray = Nothing
@@ -54,25 +54,25 @@ Public Class frmSearch
 
         Dim K As Long
         For K = 1 To Len(CityText)
-            BMap = InStr(K + 1, CityText, "<loc id=", vbTextCompare)
-            If BMap = 0 Then Exit For
-            CharIndex = InStr(BMap + 1, CityText, " t", vbTextCompare)
+            startPos = InStr(K + 1, CityText, "<loc id=", vbTextCompare)
+            If startPos = 0 Then Exit For
+            endPos = InStr(startPos + 1, CityText, " t", vbTextCompare)
             ' Ids are joined with "|||" and split below, so cityArray index N matches CityList
             ' item N.
-            If Len(Cityname) <> 0 Then Cityname = Cityname & "|||"
+            If Len(cityCodes) <> 0 Then cityCodes = cityCodes & "|||"
             ' The id starts after the 8-character "<loc id=" and its opening quote, and the length
             ' drops the closing quote. For `<loc id="ABC" t` at BMap 1, " t" is at 14, so Mid(10,
             ' 3) gives "ABC".
-            Cityname = Cityname & Mid(CityText, BMap + 9, (CharIndex - BMap - 10))
+            cityCodes = cityCodes & Mid(CityText, startPos + 9, (endPos - startPos - 10))
 
-            BMap = InStr(CharIndex + 1, CityText, ">", vbTextCompare)
-            CharIndex = InStr(BMap + 1, CityText, "<", vbTextCompare)
+            startPos = InStr(endPos + 1, CityText, ">", vbTextCompare)
+            endPos = InStr(startPos + 1, CityText, "<", vbTextCompare)
             ' The shown name is the text between the tag's ">" and the next "<".
-            CityList.Items.Add(Replace(Replace(Mid(CityText, BMap + 1, (CharIndex - BMap - 1)), ", United States", ""), vbLf, ""))
+            CityList.Items.Add(Replace(Replace(Mid(CityText, startPos + 1, (endPos - startPos - 1)), ", United States", ""), vbLf, ""))
             ' Moves the scan past this match; Next adds one more and the search begins at K + 1.
-            K = BMap + 1
+            K = startPos + 1
         Next K
-        cityArray = Split(Cityname, "|||")
+        cityArray = Split(cityCodes, "|||")
 
         Select Case CityList.Items.Count()
             Case 1

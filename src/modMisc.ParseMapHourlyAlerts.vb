@@ -59,12 +59,12 @@ Partial Module modMisc
         Dim lngCountStart As Integer
         Dim lngTag As Long
         Dim d As IO.DirectoryInfo
-        Dim doneDoingSometing As Boolean
+        Dim lastPass As Boolean
         Dim file As IO.FileInfo
         Dim fileName As String
 
         Dim strIconSet As String
-        Dim sNewHTML_DayLoop As String
+        Dim sNewHTML_HourLoop As String
         Dim strAllTemplates() As String
         Dim strTemplate As String
 
@@ -88,9 +88,9 @@ Partial Module modMisc
         Do
             DoEvents()
             key = 0
-            doneDoingSometing = True
+            lastPass = True
             lngCountStart = 1
-            sNewHTML_DayLoop = ""
+            sNewHTML_HourLoop = ""
             '' Find the HOURLY LOOP block, if any.
             ' [HOURLY LOOP COUNT=11 START=2]
             ' [TEMPLATE][HOURLY DATE][HOURLY ICON RETURN][/TEMPLATE]
@@ -176,7 +176,7 @@ Partial Module modMisc
                         If InStr(1, strTemplate, "[HOURLY WIND DIRECTION]") Then strTemplate = Replace(strTemplate, "[HOURLY WIND DIRECTION]", GetTagAny("Hourly", "WindDirection" & CStr(lngNext2 + lngCountStart - 1)))
                         If InStr(1, strTemplate, "[&nbsp;CALM]") Then strTemplate = Replace(strTemplate, "&nbsp;CALM", "")
                         ' A template whose text no tag changed adds nothing to the output.
-                        If strTemplate <> strAllTemplates(key) Then sNewHTML_DayLoop = sNewHTML_DayLoop & strTemplate
+                        If strTemplate <> strAllTemplates(key) Then sNewHTML_HourLoop = sNewHTML_HourLoop & strTemplate
                         ' The key cycles through all entries but the last, skipping the empty tail
                         ' after the final [/TEMPLATE]. With two templates it runs 0, 1, 0, 1. With
                         ' one template, or none marked, it stays 0.
@@ -187,13 +187,13 @@ Partial Module modMisc
                     Next
                     ' 14 is the length of "[/HOURLY LOOP]". Everything from the opening tag
                     ' through the closing tag is replaced by the generated blocks.
-                    s = Mid(s, 1, CInt(lngNext - 1)) & sNewHTML_DayLoop & Mid(s, CInt(lngEnd + 14))
+                    s = Mid(s, 1, CInt(lngNext - 1)) & sNewHTML_HourLoop & Mid(s, CInt(lngEnd + 14))
                     ' Another pass looks for the next loop block. Passes stop once no "[HOURLY
                     ' LOOP " with a closing "]" is left.
-                    doneDoingSometing = False
+                    lastPass = False
                 End If
             End If
-        Loop Until doneDoingSometing = True
+        Loop Until lastPass = True
 
         ' Applied to the whole page, not only the hourly blocks.
         s = Replace(s, "°", "&deg;")
@@ -222,13 +222,13 @@ Partial Module modMisc
         Dim alertList As String = ""
         Dim alertBlurb As String
         Dim cityCode As String
-        Dim doneDoingSometing As Boolean
+        Dim lastPass As Boolean
         Dim s As String = textToParse
         cityCode = GetSetting("ActiveCity", "Code")
 
         Do
             DoEvents()
-            doneDoingSometing = True
+            lastPass = True
             If InStr(1, s, "[ALERT CONTENT]", CompareMethod.Text) Then
                 alertBlurb = GetSetting("Current", "AlertBlurb")
                 Select Case Len(alertBlurb)
@@ -262,7 +262,7 @@ Partial Module modMisc
                 ' Matching ignores case here, unlike the common tags, which match case exactly.
                 s = Replace(s, "[ALERT CONTENT]", alertList, , , CompareMethod.Text)
             End If
-        Loop Until doneDoingSometing = True
+        Loop Until lastPass = True
         Erase alerts
         Return s
     End Function

@@ -5,7 +5,7 @@ Partial Module modMisc
         ' one setting unwritten rather than stopping the whole run.
         On Error Resume Next
 
-        Dim x, y As Long, j As Integer, c As String, day As String
+        Dim x, y As Long, j As Integer, startDate As String, day As String
         Dim i As Integer = 1
         Dim objXML As Xml.XmlDocument, objPNode, objCNode, objCNode2, objC2Node As Xml.XmlNode, objNodeList As Xml.XmlNodeList
         Dim curData As String = PassedData, textToSave As String, tempMode As String
@@ -34,10 +34,10 @@ Partial Module modMisc
         x = InStr(1, curData, "<lsup>", CompareMethod.Text)
         y = InStr(x, curData, " ", CompareMethod.Text)
 
-        c = Mid(curData, x + 6, y - x - 6)
+        startDate = Mid(curData, x + 6, y - x - 6)
 
-        If Len(c) <> 0 Then
-            c = ConvertDateToRegionalDate(c)
+        If Len(startDate) <> 0 Then
+            startDate = ConvertDateToRegionalDate(startDate)
 
             ' The hour sits between the first space after the date and the colon. It is turned
             ' into a 24-hour value: a following "P" adds 12 to hours below 12, so 3 PM becomes 15.
@@ -62,14 +62,14 @@ Partial Module modMisc
             ' past midnight and starts the next day. For example, an update at hour 23 with a
             ' first hour of 0 moves the date forward one day.
             If CInt(textToSave) > CInt(Mid(curData, x + 3, y - x - 3)) Then
-                c = DateAdd(DateInterval.Day, 1, CDate(c))
+                startDate = DateAdd(DateInterval.Day, 1, CDate(startDate))
             End If
         Else
             ' With no last-update date, day names count from the current date.
-            c = CStr(Date.Now())
+            startDate = CStr(Date.Now())
         End If
 
-        tempDate = CDate(c)
+        tempDate = CDate(startDate)
         day = tempDate.DayOfWeek.ToString()
 
         For Each objPNode In objXML.SelectNodes("/weather/hbhf")
@@ -84,10 +84,10 @@ Partial Module modMisc
                     ' that starts at midnight.
                     If textToSave = "0" Then
                         If j > 1 Then
-                            ' The base date is re-read from c each time, and i counts the
+                            ' The base date is re-read from startDate each time, and i counts the
                             ' midnights seen so far, so AddDays(i) gives day +1, +2 and so on
                             ' without accumulating.
-                            tempDate = CDate(c)
+                            tempDate = CDate(startDate)
                             day = tempDate.AddDays(i).DayOfWeek.ToString()
                             i += 1
                         End If

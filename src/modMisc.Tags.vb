@@ -401,10 +401,10 @@ Partial Module modMisc
     ''' </summary>
     Public Function GetTagIcon(ByVal section As String, ByVal tag As String, ByVal iconSet As String, ByVal iconExtension As String) As String
         Dim tmp As String
-        Dim moonIcon As Integer
+        Dim moonIconPos As Integer
 
-        moonIcon = InStr(1, tag, "MoonIcon")
-        If moonIcon > 0 Then
+        moonIconPos = InStr(1, tag, "MoonIcon")
+        If moonIconPos > 0 Then
             'Check for moon phases
             Return "http://image.weather.com/web/common/moonicons/52/" & GetTagAny(section, tag) & ".gif"
         Else
