@@ -61,7 +61,7 @@ Public Class frmSearch
             ' item N.
             If Len(cityCodes) <> 0 Then cityCodes = cityCodes & "|||"
             ' The id starts after the 8-character "<loc id=" and its opening quote, and the length
-            ' drops the closing quote. For `<loc id="ABC" t` at BMap 1, " t" is at 14, so Mid(10,
+            ' drops the closing quote. For `<loc id="ABC" t` at startPos 1, " t" is at 14, so Mid(10,
             ' 3) gives "ABC".
             cityCodes = cityCodes & Mid(CityText, startPos + 9, (endPos - startPos - 10))
 
